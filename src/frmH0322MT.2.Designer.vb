@@ -14,15 +14,15 @@ Partial Class frmH0322MT
     Friend WithEvents lblDDate As System.Windows.Forms.Label
     Friend WithEvents lblSDate As System.Windows.Forms.Label
     Friend WithEvents lblBiko As System.Windows.Forms.Label
-    Friend WithEvents txtBiko As NnsTextBox.NnsTextBox
+    Friend WithEvents txtBiko As WelvolorTextBox.WelvolorTextBox
     Friend WithEvents lblDenp As System.Windows.Forms.Label
-    Friend WithEvents txtSDate As NnsTextBox.NnsTextBox
-    Friend WithEvents txtDenp As NnsTextBox.NnsTextBox
-    Friend WithEvents txtDDate As NnsTextBox.NnsTextBox
+    Friend WithEvents txtSDate As WelvolorTextBox.WelvolorTextBox
+    Friend WithEvents txtDenp As WelvolorTextBox.WelvolorTextBox
+    Friend WithEvents txtDDate As WelvolorTextBox.WelvolorTextBox
     Friend WithEvents lblSOUGAKU As System.Windows.Forms.Label
     Friend WithEvents lbl区分 As System.Windows.Forms.Label
-    Friend WithEvents txtTenpo As NnsTextBox.NnsTextBox
-    Friend WithEvents txtTanto As NnsTextBox.NnsTextBox
+    Friend WithEvents txtTenpo As WelvolorTextBox.WelvolorTextBox
+    Friend WithEvents txtTanto As WelvolorTextBox.WelvolorTextBox
     Friend WithEvents chkItaku As System.Windows.Forms.CheckBox
     Friend WithEvents chkPrint As System.Windows.Forms.CheckBox
     Friend WithEvents lblKOSU As System.Windows.Forms.Label
@@ -30,7 +30,7 @@ Partial Class frmH0322MT
     Friend WithEvents lblUKEI As System.Windows.Forms.Label
     Friend WithEvents lblTotal As System.Windows.Forms.Label
     Friend WithEvents lblTAX As System.Windows.Forms.Label
-    Friend WithEvents txtTAX As NnsTextBox.NnsTextBox
+    Friend WithEvents txtTAX As WelvolorTextBox.WelvolorTextBox
     Friend WithEvents cboKUBUN As System.Windows.Forms.ComboBox
     Friend WithEvents pnlTAIL As System.Windows.Forms.Panel
     Friend WithEvents lblTkosu As System.Windows.Forms.Label
@@ -39,17 +39,17 @@ Partial Class frmH0322MT
     Friend WithEvents cboTenpo As System.Windows.Forms.ComboBox
     Friend WithEvents cboTanto As System.Windows.Forms.ComboBox
     Friend WithEvents cboSiire As System.Windows.Forms.ComboBox
-    Friend WithEvents txtGoukei As NnsTextBox.NnsTextBox
+    Friend WithEvents txtGoukei As WelvolorTextBox.WelvolorTextBox
     Friend WithEvents lblPrinter As System.Windows.Forms.Label
     Friend WithEvents lblPrnTitle As System.Windows.Forms.Label
-    Friend WithEvents txtH_Denp As NnsTextBox.NnsTextBox
+    Friend WithEvents txtH_Denp As WelvolorTextBox.WelvolorTextBox
     Friend WithEvents lblH_Denp As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents lblPanel As System.Windows.Forms.Label
-    Friend WithEvents txtSiire As NnsTextBox.NnsTextBox
+    Friend WithEvents txtSiire As WelvolorTextBox.WelvolorTextBox
     Friend WithEvents txtDummy As System.Windows.Forms.TextBox
     Friend WithEvents lblUNSOU As System.Windows.Forms.Label
-    Friend WithEvents txtUnsou As NnsTextBox.NnsTextBox
+    Friend WithEvents txtUnsou As WelvolorTextBox.WelvolorTextBox
     Friend WithEvents mrsMeisai As GrapeCity.Win.MultiRow.GcMultiRow
     Friend WithEvents Template_MT03221 As Template_F0322MT
 End Class

@@ -151,10 +151,10 @@ Partial Public Class frmH0322MT
         If gintJan1Type = 1 Or _
             gintJan1Type = 3 Then
             txtSiire.MaxLength = 3
-            txtSiire.NnsMaxValue = 999
+            txtSiire.WelvolorMaxValue = 999
         ElseIf gintJan1Type = 2 Then
             txtDenp.MaxLength = 6
-            txtDenp.NnsMaxValue = 999999
+            txtDenp.WelvolorMaxValue = 999999
             gintMAX仕入伝票行 = 9
         End If
 
@@ -490,13 +490,13 @@ Partial Public Class frmH0322MT
         If e = False Then
             mblnChk_Cancel = False
             ' Leaving the function key panel turns field exit checks back on.
-            NnsTextBox.NnsTextBox.NnsExitCheckSh = True
+            WelvolorTextBox.WelvolorTextBox.WelvolorExitCheckSh = True
         Else
 
             ' Pointing at F1, F3 or F13 turns exit checks off, so closing, clearing or searching
             ' is not blocked by a half-entered field.
             If intI = 1 Or intI = 3 Or intI = 13 Then
-                NnsTextBox.NnsTextBox.NnsExitCheckSh = False
+                WelvolorTextBox.WelvolorTextBox.WelvolorExitCheckSh = False
                 mblnChk_Cancel = True
                 If intI = 12 Then
                     Exit Sub

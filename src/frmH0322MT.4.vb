@@ -435,11 +435,11 @@ Partial Public Class frmH0322MT
         Dim intRet As Integer
         Dim objValue As Object
         Dim strName As String
-        Dim txt As NnsTextBox.NnsTextBox = CType(sender, NnsTextBox.NnsTextBox)
+        Dim txt As WelvolorTextBox.WelvolorTextBox = CType(sender, WelvolorTextBox.WelvolorTextBox)
         strName = ""
         intRet = 0
         mblnERR_On = True
-        If mblnChk_Cancel Or txt.NnsErrValue Then
+        If mblnChk_Cancel Or txt.WelvolorErrValue Then
             'チェックしない
         ElseIf txt.Text = "" Then
             txt.Focus()

@@ -5,7 +5,6 @@ Partial Public Class frmH0322MT
 
 #Region " 変数定義 "
 
-    Friend WithEvents txtNorrotraDummy As System.Windows.Forms.TextBox
 #End Region
 
 #Region " コントロールイベント"
@@ -165,13 +164,13 @@ Partial Public Class frmH0322MT
             End If
         End If
         If e.KeyCode = Keys.Enter Then
-            ' Focus passes through txtNorrotraDummy, whose Enter handler copies the date when
+            ' Focus passes through txtKaiseiDummy, whose Enter handler copies the date when
             ' gbln開成商事 is set and then forwards focus to txtDDate.
-            Me.ActiveControl = txtNorrotraDummy
+            Me.ActiveControl = txtKaiseiDummy
         End If
     End Sub
 
-    Private Sub txtNorrotraDummy_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtNorrotraDummy.Enter
+    Private Sub txtKaiseiDummy_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtKaiseiDummy.Enter
         If gbln開成商事 = True Then
             txtDDate.Text = txtSDate.Text             '開成用（配達日なしなので・・）
         End If

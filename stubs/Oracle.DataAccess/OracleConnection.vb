@@ -1,0 +1,99 @@
+' ODP.NET (Oracle.DataAccess) の代用品: MySqlConnector 経由で MariaDB へ処理を渡す。
+' Oracle 形式の接続文字列 (User Id=…;Password=…;Data Source=host:port/database) を MySqlConnector 形式に変換する。
+Imports MySqlConnector
+
+Namespace Oracle.DataAccess.Client
+
+    Public Class OracleConnection
+
+        Private mstrConnectionString As String = ""
+        Friend ReadOnly mcnnMy As New MySqlConnection
+        Friend mtrnCurrent As OracleTransaction     '実行中のトランザクション（コマンドに自動で付ける）
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal strConnect As String)
+            ConnectionString = strConnect
+        End Sub
+
+        Public Property ConnectionString As String
+            Get
+                Return mstrConnectionString
+            End Get
+            Set(ByVal value As String)
+                mstrConnectionString = If(value, "")
+                mcnnMy.ConnectionString = fncConvConnect(mstrConnectionString)
+            End Set
+        End Property
+
+        Public ReadOnly Property State As ConnectionState
+            Get
+                Return mcnnMy.State
+            End Get
+        End Property
+
+        Public Sub Open()
+            Try
+                mcnnMy.Open()
+            Catch ex As MySqlException
+                Throw New OracleException(ex.Message, ex)
+            End Try
+        End Sub
+
+        Public Sub Close()
+            mtrnCurrent = Nothing
+            mcnnMy.Close()
+        End Sub
+
+        Public Function BeginTransaction() As OracleTransaction
+            Try
+                mtrnCurrent = New OracleTransaction(Me, mcnnMy.BeginTransaction())
+            Catch ex As MySqlException
+                Throw New OracleException(ex.Message, ex)
+            End Try
+            Return mtrnCurrent
+        End Function
+
+        ''' <summary>Oracle 形式の接続文字列を MySqlConnector の接続文字列に変換する</summary>
+        Private Shared Function fncConvConnect(ByVal strOra As String) As String
+            Dim objCsb As New MySqlConnectionStringBuilder
+            Dim strKey As String, strVal As String, strSrc As String
+            Dim intPos As Integer
+
+            For Each strItem As String In strOra.Split(";"c)
+                intPos = strItem.IndexOf("="c)
+                If intPos < 0 Then Continue For
+                strKey = strItem.Substring(0, intPos).Trim.Replace(" ", "").ToUpperInvariant
+                strVal = strItem.Substring(intPos + 1).Trim
+                Select Case strKey
+                    Case "USERID", "UID", "USER"
+                        objCsb.UserID = strVal
+                    Case "PASSWORD", "PWD"
+                        objCsb.Password = strVal
+                    Case "DATASOURCE"
+                        ' host[:port][/database]
+                        strSrc = strVal
+                        intPos = strSrc.IndexOf("/"c)
+                        If intPos >= 0 Then
+                            objCsb.Database = strSrc.Substring(intPos + 1)
+                            strSrc = strSrc.Substring(0, intPos)
+                        End If
+                        intPos = strSrc.IndexOf(":"c)
+                        If intPos >= 0 Then
+                            objCsb.Port = CUInt(strSrc.Substring(intPos + 1))
+                            strSrc = strSrc.Substring(0, intPos)
+                        End If
+                        objCsb.Server = strSrc
+                    Case "POOLING"
+                        objCsb.Pooling = (strVal.ToLowerInvariant = "true")
+                End Select
+            Next
+            objCsb.CharacterSet = "utf8mb4"
+            objCsb.SslMode = MySqlSslMode.None          'ローカル接続のため暗号化しない（Mono の TLS を避ける）
+            Return objCsb.ConnectionString
+        End Function
+
+    End Class
+
+End Namespace

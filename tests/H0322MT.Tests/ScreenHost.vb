@@ -1,0 +1,120 @@
+Imports System.Reflection
+Imports System.Threading
+Imports Oracle.DataAccess.Client
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' テスト用: 画面 frmH0322MT を専用の STA スレッドで Load・Shown を通して開き、操作を実行する。
+''' 表示中に開いたダイアログ (MessageBox など) はタイマーが閉じ、その題名と文言を記録する。
+''' </summary>
+Public Module ScreenHost
+
+    '次に開くダイアログへの応答 (先頭から順に使い、尽きたら Yes)
+    Public Answers As New Queue(Of DialogResult)
+    '閉じたダイアログの文言
+    Public Seen As New List(Of String)
+    'ダイアログを閉じる前に呼ぶ処理 (テストがダイアログを操作する時)
+    Public OnDialog As Func(Of Form, Boolean)
+
+    Public Sub RunScreen(ByVal body As Action(Of frmH0322MT))
+        Dim errTest As Exception = Nothing
+        Seen.Clear()
+        Dim th As New Thread(
+            Sub()
+                Dim frm As frmH0322MT = Nothing
+                Dim tmr As New System.Windows.Forms.Timer With {.Interval = 150}
+                Try
+                    frm = New frmH0322MT
+                    AddHandler tmr.Tick, Sub() CloseDialogs(frm)
+                    tmr.Start()
+                    frm.Show()
+                    Pump()
+                    body(frm)
+                Catch ex As Exception
+                    errTest = ex
+                Finally
+                    If frm IsNot Nothing AndAlso Not frm.IsDisposed Then frm.Close()
+                    Pump()
+                    tmr.Stop()
+                    Answers.Clear()
+                    OnDialog = Nothing
+                End Try
+            End Sub)
+        th.SetApartmentState(ApartmentState.STA)
+        th.Start()
+        th.Join()
+        If errTest IsNot Nothing Then Throw New Exception(errTest.Message & " / dialogs: " & String.Join(" | ", Seen), errTest)
+    End Sub
+
+    Public Sub Pump(Optional ByVal intCount As Integer = 5)
+        For i As Integer = 1 To intCount
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Next
+    End Sub
+
+    Private Sub CloseDialogs(ByVal frmMain As Form)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If f Is frmMain OrElse Not f.Visible OrElse Not f.Modal Then Continue For
+            If OnDialog IsNot Nothing AndAlso OnDialog(f) Then Continue For
+            Seen.Add(f.Text & ":" & DialogText(f))
+            f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.Yes)
+        Next
+    End Sub
+
+    'MessageBox の本文 (Mono の MessageBoxForm が持つ文字列フィールド)
+    Private Function DialogText(ByVal f As Form) As String
+        For Each fi As FieldInfo In f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
+            If fi.FieldType Is GetType(String) AndAlso fi.Name.Contains("text") Then Return CStr(fi.GetValue(f))
+        Next
+        Return ""
+    End Function
+
+    '画面の Private なメソッドを呼ぶ
+    Public Function CallPrivate(ByVal obj As Object, ByVal strName As String, ParamArray args() As Object) As Object
+        Dim mi As MethodInfo = obj.GetType().GetMethods(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).
+            First(Function(m) m.Name = strName AndAlso m.GetParameters().Length = args.Length)
+        Dim ret As Object = mi.Invoke(obj, args)
+        Pump()
+        Return ret
+    End Function
+
+    Public Function GetPrivate(ByVal obj As Object, ByVal strName As String) As Object
+        Return obj.GetType().GetField(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(obj)
+    End Function
+
+    'F キーの押下 (パネルのイベントと同じ処理)
+    Public Sub PressF(ByVal frm As frmH0322MT, ByVal intKey As Integer)
+        CallPrivate(frm, "CntFP_cntFkey_Down", intKey)
+    End Sub
+
+    '検証用の DB 接続で SQL を実行し、先頭列の値を返す
+    Public Function DbScalar(ByVal strSQL As String, ParamArray prm() As Object) As Object
+        Using cnn As New OracleConnection(gobjCommDB.Xml初期設定.XmlConnectString)
+            cnn.Open()
+            Dim cmd As New OracleCommand(strSQL, cnn)
+            cmd.BindByName = True
+            For i As Integer = 0 To prm.Length - 1 Step 2
+                cmd.Parameters.Add(CStr(prm(i)), prm(i + 1))
+            Next
+            Dim ret As Object = cmd.ExecuteScalar()
+            cnn.Close()
+            Return ret
+        End Using
+    End Function
+
+    Public Sub DbExec(ByVal strSQL As String, ParamArray prm() As Object)
+        Using cnn As New OracleConnection(gobjCommDB.Xml初期設定.XmlConnectString)
+            cnn.Open()
+            Dim cmd As New OracleCommand(strSQL, cnn)
+            cmd.BindByName = True
+            For i As Integer = 0 To prm.Length - 1 Step 2
+                cmd.Parameters.Add(CStr(prm(i)), prm(i + 1))
+            Next
+            cmd.ExecuteNonQuery()
+            cnn.Close()
+        End Using
+    End Sub
+
+End Module
