@@ -78,16 +78,15 @@ Namespace WelvolorTextBox
         End Sub
 
         Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
-            If e.KeyCode = Keys.Enter AndAlso e.Modifiers = Keys.None Then
-                e.SuppressKeyPress = True
-                '不正値は Enter を通さない（フォームの KeyDown も呼ばない）
-                If Not fncExitCheck() Then e.Handled = True : Exit Sub
-            End If
+            Dim blnEnter As Boolean = (e.KeyCode = Keys.Enter AndAlso e.Modifiers = Keys.None)
+            '不正値は Enter を通さない（フォームの KeyDown も呼ばない）
+            If blnEnter AndAlso Not fncExitCheck() Then e.SuppressKeyPress = True : Exit Sub
             MyBase.OnKeyDown(e)
-            If e.KeyCode = Keys.Enter AndAlso e.Modifiers = Keys.None AndAlso Not e.Handled _
-               AndAlso WelvolorNextFocus AndAlso Me.Focused AndAlso FindForm() IsNot Nothing Then
+            If Not blnEnter Then Exit Sub
+            If Not e.Handled AndAlso WelvolorNextFocus AndAlso Me.Focused AndAlso FindForm() IsNot Nothing Then
                 FindForm().SelectNextControl(Me, True, True, True, True)
             End If
+            e.SuppressKeyPress = True
         End Sub
 
         Protected Overrides Sub OnValidating(ByVal e As CancelEventArgs)

@@ -1,7 +1,7 @@
 Namespace FrmCalendar
 
     ''' <summary>
-    ''' 日付選択ダイアログ（subShowCalendar 用）。日付のクリック・Enter で決定、Esc で取消。
+    ''' 日付選択ダイアログ（subShowCalendar 用）。日付のクリック（ダブルクリックも最初のクリックで決定）・Enter で決定、Esc で取消。
     ''' 決定した日付は mdtmDate。
     ''' </summary>
     Public Class frmCalendar
@@ -19,7 +19,6 @@ Namespace FrmCalendar
             Me.FormBorderStyle = FormBorderStyle.FixedToolWindow
             Me.StartPosition = FormStartPosition.Manual
             Me.ShowInTaskbar = False
-            Me.KeyPreview = True
             Me.Controls.Add(mcalDate)
             Me.ClientSize = mcalDate.Size
         End Sub
@@ -33,19 +32,17 @@ Namespace FrmCalendar
             subDecide()
         End Sub
 
-        Private Sub mcalDate_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles mcalDate.DoubleClick
-            subDecide()
-        End Sub
-
-        Private Sub frmCalendar_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
-            If e.KeyCode = Keys.Enter Then
-                e.Handled = True
-                subDecide()
-            ElseIf e.KeyCode = Keys.Escape Then
-                e.Handled = True
-                Me.DialogResult = DialogResult.Cancel
-            End If
-        End Sub
+        Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+            Select Case keyData
+                Case Keys.Enter
+                    subDecide()
+                    Return True
+                Case Keys.Escape
+                    Me.DialogResult = DialogResult.Cancel
+                    Return True
+            End Select
+            Return MyBase.ProcessCmdKey(msg, keyData)
+        End Function
 
     End Class
 

@@ -107,7 +107,7 @@ Namespace FrmMs_Get
             pnlCond.Height = If(mblnInCond1_Flag, If(mblnInCond2_Flag, 66, 36), 0)
 
             Call subList表示()
-            dgvList.Focus()
+            Me.ActiveControl = dgvList
         End Sub
 
         Private Function fncマスター名() As String
@@ -167,7 +167,6 @@ Namespace FrmMs_Get
                 dap.Fill(dtb)
             Catch ex As Exception
                 gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-                MessageBox.Show("マスターの読込に失敗しました。" & vbNewLine & ex.Message, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 cmd.Dispose()
             End Try

@@ -59,7 +59,7 @@ Namespace FrmSyohn_Get
             pnlKey.Controls.AddRange(New Control() {New Label With {.Text = "検索文字:", .Location = New Point(8, 9), .Size = New Size(110, 22), .TextAlign = ContentAlignment.MiddleRight}, txtKey, btnFind, _
                                                     New Label With {.Text = "（商品名・品番・JAN に含む文字）", .Location = New Point(516, 9), .AutoSize = True}})
 
-            Dim pnlButton As New Panel With {.Dock = DockStyle.Bottom, .Height = 44}
+            Dim pnlButton As New Panel With {.Dock = DockStyle.Bottom, .Height = 44, .Width = Me.ClientSize.Width}
             Dim btnOK As New Button With {.Text = "選択", .Size = New Size(100, 30), .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
             Dim btnCancel As New Button With {.Text = "キャンセル", .Size = New Size(110, 30), .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
             btnOK.Location = New Point(Me.ClientSize.Width - 224, 7)
@@ -82,7 +82,7 @@ Namespace FrmSyohn_Get
             txtKey.Text = ""
             Me.Text = "商品検索　" & If(mintInTenpo = 0, "（全店舗）", "（店舗 " & mintInTenpo.ToString & "）")
             Call subList表示()
-            txtKey.Focus()
+            Me.ActiveControl = txtKey
         End Sub
 
         Private Sub subList表示()
@@ -110,7 +110,6 @@ Namespace FrmSyohn_Get
                 dap.Fill(dtb)
             Catch ex As Exception
                 gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-                MessageBox.Show("商品の読込に失敗しました。" & vbNewLine & ex.Message, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 cmd.Dispose()
             End Try

@@ -7,9 +7,9 @@ cd "$(dirname "$0")/.."
 
 # --- MariaDB on 127.0.0.1:3306 ---
 if ! mysqladmin ping --silent >/dev/null 2>&1; then
-  service mariadb start >/dev/null 2>&1 || {
+  setsid service mariadb start >/dev/null 2>&1 </dev/null || {
     mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld
-    (mysqld_safe --bind-address=127.0.0.1 --port=3306 >/dev/null 2>&1 &)
+    (setsid mysqld_safe --bind-address=127.0.0.1 --port=3306 >/dev/null 2>&1 &)
   }
   for i in $(seq 60); do mysqladmin ping --silent >/dev/null 2>&1 && break; sleep 1; done
 fi
@@ -28,7 +28,7 @@ for f in src/sql/*.sql stubs/sample*.sql; do
 done
 
 # --- CUPS with cups-pdf as the default printer "PDF" ---
-lpstat -r 2>/dev/null | grep -q 'is running' || cupsd
+lpstat -r 2>/dev/null | grep -q 'is running' || setsid cupsd </dev/null
 for i in $(seq 30); do lpstat -r 2>/dev/null | grep -q 'is running' && break; sleep 1; done
 lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -E -v cups-pdf:/ -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
 lpadmin -d PDF
