@@ -27,7 +27,6 @@ Namespace WelvolorTextBox
         Private Shared mblnExitCheckSh As Boolean = True
 
         ''' <summary>全ボックス共通の離脱時チェック可否（Ｆキー上にポインタがある間 False）</summary>
-        <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
         Public Shared Property WelvolorExitCheckSh As Boolean
             Get
                 Return mblnExitCheckSh

@@ -232,7 +232,7 @@ Partial Public Class frmH0322MT
                 .mintDENP = gobjHACY.mudtKey.intDENP
                 ' Order slips use the slip number as the sequence.
                 .mintSEQ = .mintDENP
-                .mintGYO = gudtMeisai(intIndex).intGYO
+                .mintGYO = gudtMeisai(intIndex).intHGyo
                 .mintMGYO = 0
             End With
         Else

@@ -17,8 +17,30 @@ Public Module ScreenHost
     'ダイアログを閉じる前に呼ぶ処理 (テストがダイアログを操作する時)
     Public OnDialog As Func(Of Form, Boolean)
 
+    Private mblnPrepared As Boolean
+
+    'テスト実行では Application.StartupPath がテストホストのフォルダ、clsCommDB.dll がシャドウコピーのフォルダになる。
+    '製品はそこから INI・Label・clsCommDB.dll を読むので、初回に出力フォルダから写す
+    Private Sub PrepareFolders()
+        If mblnPrepared Then Exit Sub
+        Dim strBin As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
+        Dim strDll As String = IO.Path.GetDirectoryName(GetType(clsCommDB.mclsCommDB).Assembly.Location)
+        For Each strTo As String In {Application.StartupPath, strDll}
+            If IO.Path.GetFullPath(strTo).TrimEnd("/"c) = strBin Then Continue For
+            For Each strDir As String In {"INI", "Label"}
+                IO.Directory.CreateDirectory(IO.Path.Combine(strTo, strDir))
+                For Each strFile As String In IO.Directory.GetFiles(IO.Path.Combine(strBin, strDir))
+                    IO.File.Copy(strFile, IO.Path.Combine(strTo, strDir, IO.Path.GetFileName(strFile)), True)
+                Next
+            Next
+            If strTo <> strDll Then IO.File.Copy(IO.Path.Combine(strBin, "clsCommDB.dll"), IO.Path.Combine(strTo, "clsCommDB.dll"), True)
+        Next
+        mblnPrepared = True
+    End Sub
+
     Public Sub RunScreen(ByVal body As Action(Of frmH0322MT))
         Dim errTest As Exception = Nothing
+        PrepareFolders()
         Seen.Clear()
         Dim th As New Thread(
             Sub()
@@ -91,7 +113,8 @@ Public Module ScreenHost
 
     '検証用の DB 接続で SQL を実行し、先頭列の値を返す
     Public Function DbScalar(ByVal strSQL As String, ParamArray prm() As Object) As Object
-        Using cnn As New OracleConnection(gobjCommDB.Xml初期設定.XmlConnectString)
+        Dim cnn As New OracleConnection(gobjCommDB.Xml初期設定.XmlConnectString)
+        Try
             cnn.Open()
             Dim cmd As New OracleCommand(strSQL, cnn)
             cmd.BindByName = True
@@ -99,13 +122,15 @@ Public Module ScreenHost
                 cmd.Parameters.Add(CStr(prm(i)), prm(i + 1))
             Next
             Dim ret As Object = cmd.ExecuteScalar()
-            cnn.Close()
             Return ret
-        End Using
+        Finally
+            cnn.Close()
+        End Try
     End Function
 
     Public Sub DbExec(ByVal strSQL As String, ParamArray prm() As Object)
-        Using cnn As New OracleConnection(gobjCommDB.Xml初期設定.XmlConnectString)
+        Dim cnn As New OracleConnection(gobjCommDB.Xml初期設定.XmlConnectString)
+        Try
             cnn.Open()
             Dim cmd As New OracleCommand(strSQL, cnn)
             cmd.BindByName = True
@@ -113,8 +138,9 @@ Public Module ScreenHost
                 cmd.Parameters.Add(CStr(prm(i)), prm(i + 1))
             Next
             cmd.ExecuteNonQuery()
+        Finally
             cnn.Close()
-        End Using
+        End Try
     End Sub
 
 End Module

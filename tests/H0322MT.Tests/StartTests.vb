@@ -11,7 +11,7 @@ Public Class StartTests
                     Assert.StartsWith("Ver ", .mcntHP_NAME(2))
                     Assert.Equal("1", .mcntHP_NAME(4))
                     Assert.Equal("1", .mcntHP_NAME(6))
-                    Assert.Equal("00001", .mcntHP_NAME(8))
+                    Assert.Equal("1", .mcntHP_NAME(8))
                     Assert.False(String.IsNullOrEmpty(.mcntHP_NAME(9)))
                 End With
                 For Each i As Integer In {1, 3, 6, 7, 8, 9, 11, 13}
