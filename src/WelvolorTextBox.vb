@@ -24,17 +24,8 @@ Namespace WelvolorTextBox
             DateTime
         End Enum
 
-        Private Shared mblnExitCheckSh As Boolean = True
-
         ''' <summary>全ボックス共通の離脱時チェック可否（Ｆキー上にポインタがある間 False）</summary>
-        Public Shared Property WelvolorExitCheckSh As Boolean
-            Get
-                Return mblnExitCheckSh
-            End Get
-            Set(value As Boolean)
-                mblnExitCheckSh = value
-            End Set
-        End Property
+        Public Shared Property WelvolorExitCheckSh As Boolean = True
 
         Public Property WelvolorCharMode As CHAR_MODE = CHAR_MODE.All
         Public Property WelvolorMode As USE_MODE = USE_MODE.All

@@ -1,5 +1,3 @@
-Imports Oracle.DataAccess.Client
-
 Namespace clsBUMON
 
     ''' <summary>部門マスター(BUMON)。</summary>
@@ -21,16 +19,8 @@ Namespace clsBUMON
 
         ''' <summary>mudtBUMON(0) の会社・部門コードで部門を読み、mudtBUMON(0) に入れる。無い時 False。</summary>
         Public Function fnc部門_get() As Boolean
-            Dim strSQL As String = "select NM, SIRTAX, URITAX, IKUBN, TAXNO1, TAXNO2, TAXNOD from BUMON where KAISYA = :KAISYA and CD = :CD"
-            Dim cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-            Dim dr As OracleDataReader = Nothing
-            fnc部門_get = False
-            Try
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", mudtBUMON(0).mintKAISYA)
-                cmd.Parameters.Add("CD", mudtBUMON(0).mintCD)
-                dr = cmd.ExecuteReader()
-                If dr.Read() Then
+            Return clsSITZ.ClsDBCmd.fncReadRow("select NM, SIRTAX, URITAX, IKUBN, TAXNO1, TAXNO2, TAXNOD from BUMON where KAISYA = :KAISYA and CD = :CD",
+                Sub(dr)
                     With mudtBUMON(0)
                         .mstrNM = If(IsDBNull(dr("NM")), "", dr("NM").ToString)
                         .mintSIRTAX = fncInt(dr("SIRTAX"))
@@ -40,19 +30,7 @@ Namespace clsBUMON
                         .EffectiveTaxNo2 = fncInt(dr("TAXNO2"))
                         .EffectiveTaxNoD = fncInt(dr("TAXNOD"))
                     End With
-                    fnc部門_get = True
-                End If
-            Catch ex As Exception
-                gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-            Finally
-                If dr IsNot Nothing Then dr.Close()
-                cmd.Dispose()
-            End Try
-        End Function
-
-        Private Function fncInt(ByVal obj As Object) As Integer
-            If IsDBNull(obj) Then Return 0
-            Return CInt(obj)
+                End Sub, "KAISYA", mudtBUMON(0).mintKAISYA, "CD", mudtBUMON(0).mintCD)
         End Function
 
     End Class

@@ -1,5 +1,3 @@
-Imports Oracle.DataAccess.Client
-
 Namespace clsSIIRE
 
     ''' <summary>仕入先マスター(SIIRE)。</summary>
@@ -22,16 +20,8 @@ Namespace clsSIIRE
 
         ''' <summary>mudtSIIRE(0) の会社・仕入先コードで仕入先を読み、mudtSIIRE(0) に入れる。無い時 False。</summary>
         Public Function fnc仕入先_get() As Boolean
-            Dim strSQL As String = "select NM, SOUGAKU, TAXKUBN, TAXCOMP, HAKUBN, HAHOU, DKEI_COMP, UKEI_COMP from SIIRE where KAISYA = :KAISYA and CD = :CD"
-            Dim cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-            Dim dr As OracleDataReader = Nothing
-            fnc仕入先_get = False
-            Try
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", mudtSIIRE(0).mintKAISYA)
-                cmd.Parameters.Add("CD", mudtSIIRE(0).mintCD)
-                dr = cmd.ExecuteReader()
-                If dr.Read() Then
+            Return clsSITZ.ClsDBCmd.fncReadRow("select NM, SOUGAKU, TAXKUBN, TAXCOMP, HAKUBN, HAHOU, DKEI_COMP, UKEI_COMP from SIIRE where KAISYA = :KAISYA and CD = :CD",
+                Sub(dr)
                     With mudtSIIRE(0)
                         .mstrNM = If(IsDBNull(dr("NM")), "", dr("NM").ToString)
                         .mintSOUGAKU = fncInt(dr("SOUGAKU"))
@@ -42,19 +32,7 @@ Namespace clsSIIRE
                         .mintDKEI_COMP = fncInt(dr("DKEI_COMP"))
                         .mintUKEI_COMP = fncInt(dr("UKEI_COMP"))
                     End With
-                    fnc仕入先_get = True
-                End If
-            Catch ex As Exception
-                gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-            Finally
-                If dr IsNot Nothing Then dr.Close()
-                cmd.Dispose()
-            End Try
-        End Function
-
-        Private Function fncInt(ByVal obj As Object) As Integer
-            If IsDBNull(obj) Then Return 0
-            Return CInt(obj)
+                End Sub, "KAISYA", mudtSIIRE(0).mintKAISYA, "CD", mudtSIIRE(0).mintCD)
         End Function
 
     End Class

@@ -282,7 +282,7 @@ Namespace clsSITZ
             Dim udtM As Data_M
             Dim dicCnt As New Dictionary(Of Integer, Integer)
             Dim intP As Integer
-            Dim intTenpoS As Integer = If(gintSyohnTenpoLock <> 0, 0, mudtKey.intTENPO)     '商品マスターの店舗
+            Dim intTenpoS As Integer = fncSyohnTenpo(mudtKey.intTENPO)     '商品マスターの店舗
             Dim trn As OracleTransaction = gobjCommDB.mcnnMate.BeginTransaction()
             Dim db As New ClsDBCmd(trn)
 
@@ -304,7 +304,7 @@ Namespace clsSITZ
                         Throw New ApplicationException("伝票がありません SEQ=" & mudtKey.intSEQ.ToString)
                     End If
                 Else
-                    mudtKey.intSEQ = fnc新SEQ(db)
+                    mudtKey.intSEQ = CInt(db.fncCounter(mintKaisya, "SITZ_SEQ"))
                 End If
 
                 '伝票
@@ -390,14 +390,6 @@ Namespace clsSITZ
             Return True
         End Function
 
-        'COUNTER 'SITZ_SEQ' を 1 進めて返す
-        Private Function fnc新SEQ(ByVal db As ClsDBCmd) As Integer
-            If db.fncExec("update COUNTER set CNTNO = CNTNO + 1 where KAISYA = :KAISYA and CNTKEY = 'SITZ_SEQ'", "KAISYA", mintKaisya) = 0 Then
-                db.fncExec("insert into COUNTER (KAISYA, CNTKEY, CNTNO) values (:KAISYA, 'SITZ_SEQ', 1)", "KAISYA", mintKaisya)
-            End If
-            Return CInt(db.fncScalar("select CNTNO from COUNTER where KAISYA = :KAISYA and CNTKEY = 'SITZ_SEQ'", "KAISYA", mintKaisya))
-        End Function
-
         '登録済の明細行 (構成品を除く) の行番号・数量・発注の結び付き
         Private Function fnc登録済明細(ByVal db As ClsDBCmd) As DataTable
             Return db.fncTable("select GYO, KOSU, HSDATE, HTENPO, HSIIRE, HDENP, HGYO from SITZM" &
@@ -448,7 +440,7 @@ Namespace clsSITZ
     End Class
 
     ''' <summary>
-    ''' SQL 実行の共通部品 (ClsSITZ・ClsHACY・ClsTAGTR)。1 つの OracleCommand を使い回し、値は :名前 で結び付ける。
+    ''' SQL 実行の共通部品 (伝票・マスターのクラス、modH0322MT_ACCESS)。1 つの OracleCommand を使い回し、値は :名前 で結び付ける。
     ''' 構造体のフィールドは、名前から型の接頭辞 (int/lng/dec/str) を除いた大文字の列に対応させる。
     ''' </summary>
     Friend Class ClsDBCmd
@@ -487,6 +479,30 @@ Namespace clsSITZ
             Dim dap As New OracleDataAdapter(mcmd)
             dap.Fill(dtb)
             Return dtb
+        End Function
+
+        ''' <summary>
+        ''' SELECT の最初の行を subRead (Nothing 可) に渡し、行が有れば True。
+        ''' 読めない・subRead が失敗した時はログを出して False。
+        ''' </summary>
+        Public Shared Function fncReadRow(ByVal strSQL As String, ByVal subRead As Action(Of DataRow), ByVal ParamArray objPrm() As Object) As Boolean
+            Try
+                Dim dtb As DataTable = New ClsDBCmd().fncTable(strSQL, objPrm)
+                If dtb.Rows.Count = 0 Then Return False
+                If subRead IsNot Nothing Then subRead(dtb.Rows(0))
+                Return True
+            Catch ex As Exception
+                gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
+                Return False
+            End Try
+        End Function
+
+        'COUNTER の番号 strKey を 1 進めて返す (無ければ 1 で作る)
+        Public Function fncCounter(ByVal intKaisya As Integer, ByVal strKey As String) As Long
+            If fncExec("update COUNTER set CNTNO = CNTNO + 1 where KAISYA = :KAISYA and CNTKEY = :CNTKEY", "KAISYA", intKaisya, "CNTKEY", strKey) = 0 Then
+                fncExec("insert into COUNTER (KAISYA, CNTKEY, CNTNO) values (:KAISYA, :CNTKEY, 1)", "KAISYA", intKaisya, "CNTKEY", strKey)
+            End If
+            Return CLng(fncScalar("select CNTNO from COUNTER where KAISYA = :KAISYA and CNTKEY = :CNTKEY", "KAISYA", intKaisya, "CNTKEY", strKey))
         End Function
 
         '名前・値の組から INSERT を作って実行する

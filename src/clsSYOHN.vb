@@ -1,5 +1,3 @@
-Imports Oracle.DataAccess.Client
-
 Namespace clsSYOHN
 
     ''' <summary>
@@ -61,16 +59,8 @@ Namespace clsSYOHN
 
         ''' <summary>mudtSYOHN(0) の会社・店舗・商品コードで商品を読み、mudtSYOHN(0) に入れる。無い時 False。</summary>
         Public Function fnc商品_get() As Boolean
-            Dim cmd As New OracleCommand(C_SQL, gobjCommDB.mcnnMate)
-            Dim dr As OracleDataReader = Nothing
-            fnc商品_get = False
-            Try
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", mudtSYOHN(0).mintKAISYA)
-                cmd.Parameters.Add("TENPO", fncTenpo(mudtSYOHN(0).mintTENPO))
-                cmd.Parameters.Add("CD", mudtSYOHN(0).mlngCD)
-                dr = cmd.ExecuteReader()
-                If dr.Read() Then
+            Return clsSITZ.ClsDBCmd.fncReadRow(C_SQL,
+                Sub(dr)
                     With mudtSYOHN(0)
                         .mstrNM = fncStr(dr("NM"))
                         .mstrHINBAN = fncStr(dr("HINBAN"))
@@ -107,53 +97,18 @@ Namespace clsSYOHN
                         .EffectiveTaxNo2 = fncInt(dr("TAXNO2"))
                         .EffectiveTaxNoD = fncInt(dr("TAXNOD"))
                     End With
-                    fnc商品_get = True
-                End If
-            Catch ex As Exception
-                gobjCommDB.psbログ出力ERR(gstrPGMID, C_SQL, ex)
-            Finally
-                If dr IsNot Nothing Then dr.Close()
-                cmd.Dispose()
-            End Try
+                End Sub, "KAISYA", mudtSYOHN(0).mintKAISYA, "TENPO", fncSyohnTenpo(mudtSYOHN(0).mintTENPO), "CD", mudtSYOHN(0).mlngCD)
         End Function
 
         ''' <summary>mintKaisya・mintTenpo・mlngCd の商品が有り、削除されていなければ True。</summary>
         Public Function fncSyohn_Check_NoDelete() As Boolean
-            Dim strSQL As String = "select COUNT(*) from SYOHN where KAISYA = :KAISYA and TENPO = :TENPO and CD = :CD and DELDATE = 0"
-            Dim cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-            fncSyohn_Check_NoDelete = False
-            Try
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", mintKaisya)
-                cmd.Parameters.Add("TENPO", fncTenpo(mintTenpo))
-                cmd.Parameters.Add("CD", mlngCd)
-                fncSyohn_Check_NoDelete = (CLng(cmd.ExecuteScalar()) > 0)
-            Catch ex As Exception
-                gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-            Finally
-                cmd.Dispose()
-            End Try
-        End Function
-
-        '商品を全店共通で持つ時は店舗 0
-        Private Function fncTenpo(ByVal intTenpo As Integer) As Integer
-            If gintSyohnTenpoLock <> 0 Then Return 0
-            Return intTenpo
+            Return clsSITZ.ClsDBCmd.fncReadRow("select CD from SYOHN where KAISYA = :KAISYA and TENPO = :TENPO and CD = :CD and DELDATE = 0",
+                                               Nothing, "KAISYA", mintKaisya, "TENPO", fncSyohnTenpo(mintTenpo), "CD", mlngCd)
         End Function
 
         Private Function fncStr(ByVal obj As Object) As String
             If IsDBNull(obj) Then Return ""
             Return obj.ToString
-        End Function
-
-        Private Function fncInt(ByVal obj As Object) As Integer
-            If IsDBNull(obj) Then Return 0
-            Return CInt(obj)
-        End Function
-
-        Private Function fncDec(ByVal obj As Object) As Decimal
-            If IsDBNull(obj) Then Return 0
-            Return CDec(obj)
         End Function
 
     End Class

@@ -1,5 +1,3 @@
-Imports Oracle.DataAccess.Client
-
 Namespace clsTAXMF
 
     ''' <summary>税率（パーセント）。</summary>
@@ -12,26 +10,11 @@ Namespace clsTAXMF
 
         ''' <summary>税コードの intDate(yyyyMMdd) 時点の税率。登録が無い時 Nothing。</summary>
         Public Function GetTaxInfo(ByVal intTaxNo As Integer, ByVal intDate As Integer) As TaxInfo
-            Dim strSQL As String = "select RITU from TAXMF where TAXNO = :TAXNO and SDATE <= :SDATE order by SDATE desc"
-            Dim cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-            Dim dr As OracleDataReader = Nothing
-            GetTaxInfo = Nothing
-            Try
-                cmd.BindByName = True
-                cmd.Parameters.Add("TAXNO", intTaxNo)
-                cmd.Parameters.Add("SDATE", intDate)
-                dr = cmd.ExecuteReader()
-                If dr.Read() Then
-                    Dim objTax As New TaxInfo
-                    objTax.RITU = If(IsDBNull(dr("RITU")), 0D, CDec(dr("RITU")))
-                    GetTaxInfo = objTax
-                End If
-            Catch ex As Exception
-                gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-            Finally
-                If dr IsNot Nothing Then dr.Close()
-                cmd.Dispose()
-            End Try
+            Dim objTax As TaxInfo = Nothing
+            clsSITZ.ClsDBCmd.fncReadRow("select RITU from TAXMF where TAXNO = :TAXNO and SDATE <= :SDATE order by SDATE desc",
+                Sub(dr) objTax = New TaxInfo With {.RITU = If(IsDBNull(dr("RITU")), 0D, CDec(dr("RITU")))},
+                "TAXNO", intTaxNo, "SDATE", intDate)
+            Return objTax
         End Function
 
     End Class

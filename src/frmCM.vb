@@ -5,7 +5,7 @@
 '   確定で DialogResult.Yes、キャンセルで No。
 '***********************************************************************************
 Public Class frmCM
-    Inherits Form
+    Inherits frmPickBase
 
     Public txtCM1 As New TextBox
     Public txtCM2 As New TextBox
@@ -20,14 +20,8 @@ Public Class frmCM
         mdtbCM = If(dtbCM, New DataTable)
         mtxt入力先 = txtCM1
 
-        Me.Text = "タグコメント"
-        Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+        sub画面設定(Me, "タグコメント", True)
         Me.ClientSize = New Size(700, 330)
-        Me.StartPosition = FormStartPosition.CenterParent
-        Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.MaximizeBox = False
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
 
         For Each objRow() As Object In New Object()() {New Object() {"コメント1:", txtCM1, lblNM1, 20}, New Object() {"コメント2:", txtCM2, lblNM2, 60}}
             Dim txt As TextBox = CType(objRow(1), TextBox)
@@ -47,23 +41,15 @@ Public Class frmCM
             Me.Controls.Add(lbl)
         Next
 
+        sub一覧設定(dgvList, AddressOf sub一覧から選択)
         With dgvList
             .Location = New Point(370, 10)
             .Size = New Size(320, 270)
-            .ReadOnly = True
-            .AllowUserToAddRows = False
-            .AllowUserToDeleteRows = False
-            .AllowUserToResizeRows = False
-            .RowHeadersVisible = False
-            .MultiSelect = False
-            .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-            .AutoGenerateColumns = False
             .TabStop = False
             .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "CD", .HeaderText = "コード", .Width = 70})
             .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "NM", .HeaderText = "コメント", .AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill})
             .DataSource = mdtbCM
         End With
-        AddHandler dgvList.CellDoubleClick, Sub(s, e) If e.RowIndex >= 0 Then sub一覧から選択()
 
         Dim btnOK As New Button With {.Text = "確定", .Size = New Size(100, 30), .Location = New Point(474, 290)}
         Dim btnCancel As New Button With {.Text = "キャンセル", .Size = New Size(110, 30), .Location = New Point(580, 290)}
@@ -100,31 +86,22 @@ Public Class frmCM
                 Exit Sub
             End If
         Next
-        Me.DialogResult = DialogResult.Yes
-        Me.Close()
+        sub閉じる(DialogResult.Yes)
     End Sub
 
-    Private Sub subキャンセル()
-        Me.DialogResult = DialogResult.No
-        Me.Close()
+    Protected Overrides Sub subキャンセル()
+        sub閉じる(DialogResult.No)
     End Sub
 
-    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-        Select Case keyData
-            Case Keys.Enter
-                If Me.ActiveControl Is dgvList Then
-                    Call sub一覧から選択()
-                ElseIf Me.ActiveControl Is txtCM1 Then
-                    txtCM2.Focus()
-                Else
-                    Call sub確定()
-                End If
-                Return True
-            Case Keys.Escape
-                Call subキャンセル()
-                Return True
-        End Select
-        Return MyBase.ProcessCmdKey(msg, keyData)
-    End Function
+    'Enter: 一覧では一覧から選択、コメント1 ではコメント2 へ、他は確定
+    Protected Overrides Sub sub選択()
+        If Me.ActiveControl Is dgvList Then
+            Call sub一覧から選択()
+        ElseIf Me.ActiveControl Is txtCM1 Then
+            txtCM2.Focus()
+        Else
+            Call sub確定()
+        End If
+    End Sub
 
 End Class

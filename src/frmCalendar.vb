@@ -5,7 +5,7 @@ Namespace FrmCalendar
     ''' 決定した日付は mdtmDate。
     ''' </summary>
     Public Class frmCalendar
-        Inherits Form
+        Inherits frmPickBase
 
         Private WithEvents mcalDate As New MonthCalendar
         Public mdtmDate As Date
@@ -23,26 +23,18 @@ Namespace FrmCalendar
             Me.ClientSize = mcalDate.Size
         End Sub
 
-        Private Sub subDecide()
+        Protected Overrides Sub sub選択()
             mdtmDate = mcalDate.SelectionStart.Date
             Me.DialogResult = DialogResult.OK
         End Sub
 
-        Private Sub mcalDate_DateSelected(ByVal sender As Object, ByVal e As DateRangeEventArgs) Handles mcalDate.DateSelected
-            subDecide()
+        Protected Overrides Sub subキャンセル()
+            Me.DialogResult = DialogResult.Cancel
         End Sub
 
-        Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-            Select Case keyData
-                Case Keys.Enter
-                    subDecide()
-                    Return True
-                Case Keys.Escape
-                    Me.DialogResult = DialogResult.Cancel
-                    Return True
-            End Select
-            Return MyBase.ProcessCmdKey(msg, keyData)
-        End Function
+        Private Sub mcalDate_DateSelected(ByVal sender As Object, ByVal e As DateRangeEventArgs) Handles mcalDate.DateSelected
+            sub選択()
+        End Sub
 
     End Class
 

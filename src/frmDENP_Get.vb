@@ -11,7 +11,7 @@ Imports Oracle.DataAccess.Client
 Namespace FrmDENP_Get
 
     Public Class frmDENP_Get
-        Inherits Form
+        Inherits frmPickBase
 
         '入力
         Public mcnnMate As OracleConnection
@@ -39,23 +39,12 @@ Namespace FrmDENP_Get
         Private ReadOnly lblCond As New Label
 
         Public Sub New()
-            Me.Text = "伝票検索"
-            Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+            sub画面設定(Me, "伝票検索", False)
             Me.Size = New Size(900, 520)
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.MinimizeBox = False
-            Me.ShowInTaskbar = False
 
+            sub一覧設定(dgvList, AddressOf sub選択)
             With dgvList
                 .Dock = DockStyle.Fill
-                .ReadOnly = True
-                .AllowUserToAddRows = False
-                .AllowUserToDeleteRows = False
-                .AllowUserToResizeRows = False
-                .RowHeadersVisible = False
-                .MultiSelect = False
-                .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-                .AutoGenerateColumns = False
                 .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "S_DATE_DSP", .HeaderText = "処理日付", .Width = 100})
                 .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "DDATE_DSP", .HeaderText = "伝票日付", .Width = 100})
                 .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "DENP", .HeaderText = "伝票番号", .Width = 90})
@@ -70,24 +59,14 @@ Namespace FrmDENP_Get
                 .Columns(7).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 .Columns(7).DefaultCellStyle.Format = "#,##0"
             End With
-            AddHandler dgvList.CellDoubleClick, Sub(s, e) If e.RowIndex >= 0 Then sub選択()
 
             lblCond.Dock = DockStyle.Top
             lblCond.Height = 28
             lblCond.TextAlign = ContentAlignment.MiddleLeft
 
-            Dim pnlButton As New Panel With {.Dock = DockStyle.Bottom, .Height = 44, .Width = Me.ClientSize.Width}
-            Dim btnOK As New Button With {.Text = "選択", .Size = New Size(100, 30), .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
-            Dim btnCancel As New Button With {.Text = "キャンセル", .Size = New Size(110, 30), .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
-            btnOK.Location = New Point(Me.ClientSize.Width - 224, 7)
-            btnCancel.Location = New Point(Me.ClientSize.Width - 118, 7)
-            AddHandler btnOK.Click, Sub() sub選択()
-            AddHandler btnCancel.Click, Sub() subキャンセル()
-            pnlButton.Controls.AddRange(New Control() {btnOK, btnCancel})
-
             Me.Controls.Add(dgvList)
             Me.Controls.Add(lblCond)
-            Me.Controls.Add(pnlButton)
+            subボタン欄(Me, "選択", AddressOf sub選択, AddressOf subキャンセル)
         End Sub
 
         '表示の度に、その時の条件で一覧を作る
@@ -151,16 +130,7 @@ Namespace FrmDENP_Get
                          " order by H.S_DATE desc, H.DENP desc"
             End If
             cmd.CommandText = strSQL
-
-            Dim dtb As New DataTable
-            Try
-                Dim dap As New OracleDataAdapter(cmd)
-                dap.Fill(dtb)
-            Catch ex As Exception
-                gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-            Finally
-                cmd.Dispose()
-            End Try
+            Dim dtb As DataTable = fnc一覧読込(cmd, strSQL)
 
             '表示用の項目
             For Each strCol As String In New String() {"S_DATE_DSP", "DDATE_DSP", "TENPO_DSP", "SIIRE_DSP", "KUBN_DSP"}
@@ -176,11 +146,7 @@ Namespace FrmDENP_Get
             dgvList.DataSource = dtb
         End Sub
 
-        Private Shared Function fncInt(ByVal obj As Object) As Integer
-            Return If(IsDBNull(obj), 0, CInt(obj))
-        End Function
-
-        Private Sub sub選択()
+        Protected Overrides Sub sub選択()
             If dgvList.CurrentRow Is Nothing Then Exit Sub
             Dim drv As DataRowView = CType(dgvList.CurrentRow.DataBoundItem, DataRowView)
             gintOut区分 = fncInt(drv("KUBN"))
@@ -191,27 +157,13 @@ Namespace FrmDENP_Get
             gintOut伝票番号 = fncInt(drv("DENP"))
             gintOut連番 = fncInt(drv("SEQ"))
             gblnOutFlag = True
-            Me.DialogResult = DialogResult.OK
-            Me.Close()
+            sub閉じる(DialogResult.OK)
         End Sub
 
-        Private Sub subキャンセル()
+        Protected Overrides Sub subキャンセル()
             gblnOutFlag = False
-            Me.DialogResult = DialogResult.Cancel
-            Me.Close()
+            sub閉じる(DialogResult.Cancel)
         End Sub
-
-        Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-            Select Case keyData
-                Case Keys.Enter
-                    Call sub選択()
-                    Return True
-                Case Keys.Escape
-                    Call subキャンセル()
-                    Return True
-            End Select
-            Return MyBase.ProcessCmdKey(msg, keyData)
-        End Function
 
     End Class
 

@@ -13,12 +13,8 @@ Public Class frmH0322MT_設定
     Private Shared ReadOnly mstr項目() As String = {"", "", "区分", "委託仕入", "伝票印刷", "店舗", "仕入先", "備考", "担当者", "処理日付", "伝票日付", "伝票番号", "発注伝番"}
 
     Public Sub New()
-        Me.Text = "画面設定"
-        Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+        frmPickBase.sub画面設定(Me, "画面設定", False)
         Me.Size = New Size(1100, 470)
-        Me.StartPosition = FormStartPosition.CenterParent
-        Me.MinimizeBox = False
-        Me.ShowInTaskbar = False
 
         With dtbList.Columns
             .Add("NO", GetType(Integer))
@@ -69,18 +65,9 @@ Public Class frmH0322MT_設定
         Dim lblGuide As New Label With {.Dock = DockStyle.Top, .Height = 26, .TextAlign = ContentAlignment.MiddleLeft, _
             .Text = " レベル 0:非表示　タブ停止 0:停止しない　初期化・フォーカス 1以上:する　新規値: 区分は 0～3、委託仕入・伝票印刷は 0/1"}
 
-        Dim pnlButton As New Panel With {.Dock = DockStyle.Bottom, .Height = 44, .Width = Me.ClientSize.Width}
-        Dim btnOK As New Button With {.Text = "更新", .Size = New Size(100, 30), .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
-        Dim btnCancel As New Button With {.Text = "キャンセル", .Size = New Size(110, 30), .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
-        btnOK.Location = New Point(Me.ClientSize.Width - 224, 7)
-        btnCancel.Location = New Point(Me.ClientSize.Width - 118, 7)
-        AddHandler btnOK.Click, Sub() sub更新()
-        AddHandler btnCancel.Click, Sub() subキャンセル()
-        pnlButton.Controls.AddRange(New Control() {btnOK, btnCancel})
-
         Me.Controls.Add(dgvList)
         Me.Controls.Add(lblGuide)
-        Me.Controls.Add(pnlButton)
+        frmPickBase.subボタン欄(Me, "更新", AddressOf sub更新, AddressOf subキャンセル)
     End Sub
 
     Private Sub sub更新()

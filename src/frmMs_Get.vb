@@ -10,7 +10,7 @@ Imports Oracle.DataAccess.Client
 Namespace FrmMs_Get
 
     Public Class frmMs_Get
-        Inherits Form
+        Inherits frmPickBase
 
         '入力
         Public mintInKaisya As Integer
@@ -36,31 +36,17 @@ Namespace FrmMs_Get
         Private ReadOnly txtTo(2) As TextBox
 
         Public Sub New()
-            Me.Text = "マスター検索"
-            Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+            sub画面設定(Me, "マスター検索", True)
             Me.Size = New Size(460, 460)
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.MaximizeBox = False
-            Me.MinimizeBox = False
-            Me.ShowInTaskbar = False
             Me.KeyPreview = True
 
+            sub一覧設定(dgvList, AddressOf sub選択)
             With dgvList
                 .Dock = DockStyle.Fill
-                .ReadOnly = True
-                .AllowUserToAddRows = False
-                .AllowUserToDeleteRows = False
-                .AllowUserToResizeRows = False
-                .RowHeadersVisible = False
-                .MultiSelect = False
-                .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-                .AutoGenerateColumns = False
                 .Columns.Add(New DataGridViewTextBoxColumn With {.Name = "CD", .DataPropertyName = "CD", .HeaderText = "コード", .Width = 100})
                 .Columns(0).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 .Columns.Add(New DataGridViewTextBoxColumn With {.Name = "NM", .DataPropertyName = "NM", .HeaderText = "名称", .AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill})
             End With
-            AddHandler dgvList.CellDoubleClick, Sub(s, e) If e.RowIndex >= 0 Then sub選択()
 
             pnlCond.Dock = DockStyle.Top
             For intI As Integer = 1 To 2
@@ -71,17 +57,10 @@ Namespace FrmMs_Get
                     New Label With {.Text = "～", .Location = New Point(216, 8 + (intI - 1) * 30), .Size = New Size(26, 22)}, txtTo(intI)})
             Next
 
-            Dim pnlButton As New Panel With {.Dock = DockStyle.Bottom, .Height = 44}
-            Dim btnOK As New Button With {.Text = "選択", .Size = New Size(100, 30), .Location = New Point(224, 7)}
-            Dim btnCancel As New Button With {.Text = "キャンセル", .Size = New Size(110, 30), .Location = New Point(330, 7)}
-            AddHandler btnOK.Click, Sub() sub選択()
-            AddHandler btnCancel.Click, Sub() subキャンセル()
-            pnlButton.Controls.AddRange(New Control() {btnOK, btnCancel})
-
             '一覧 (Fill) を先に追加し、上下のパネルを後から追加する (ドッキング順)
             Me.Controls.Add(dgvList)
             Me.Controls.Add(pnlCond)
-            Me.Controls.Add(pnlButton)
+            subボタン欄(Me, "選択", AddressOf sub選択, AddressOf subキャンセル)
         End Sub
 
         '表示の度に、その時の入力項目で一覧を作る
@@ -160,17 +139,7 @@ Namespace FrmMs_Get
                 cmd.Parameters.Add("TO2", mlngInCond2_To)
             End If
             cmd.CommandText = strSQL & " order by CD"
-
-            Dim dtb As New DataTable
-            Try
-                Dim dap As New OracleDataAdapter(cmd)
-                dap.Fill(dtb)
-            Catch ex As Exception
-                gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-            Finally
-                cmd.Dispose()
-            End Try
-            dgvList.DataSource = dtb
+            dgvList.DataSource = fnc一覧読込(cmd, strSQL)
         End Sub
 
         '条件行の範囲を読み直して再検索
@@ -185,36 +154,27 @@ Namespace FrmMs_Get
             Call subList表示()
         End Sub
 
-        Private Sub sub選択()
+        Protected Overrides Sub sub選択()
             If dgvList.CurrentRow Is Nothing Then Exit Sub
             Dim drv As DataRowView = CType(dgvList.CurrentRow.DataBoundItem, DataRowView)
             mlngOutCD = CLng(drv("CD"))
             mstrOutNM = If(IsDBNull(drv("NM")), "", drv("NM").ToString)
             mblnOutFlag = True
-            Me.DialogResult = DialogResult.OK
-            Me.Close()
+            sub閉じる(DialogResult.OK)
         End Sub
 
-        Private Sub subキャンセル()
+        Protected Overrides Sub subキャンセル()
             mblnOutFlag = False
-            Me.DialogResult = DialogResult.Cancel
-            Me.Close()
+            sub閉じる(DialogResult.Cancel)
         End Sub
 
+        '条件行の Enter は再検索
         Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-            Select Case keyData
-                Case Keys.Enter
-                    If TypeOf Me.ActiveControl Is TextBox Then
-                        Call sub再検索()
-                        dgvList.Focus()
-                    Else
-                        Call sub選択()
-                    End If
-                    Return True
-                Case Keys.Escape
-                    Call subキャンセル()
-                    Return True
-            End Select
+            If keyData = Keys.Enter AndAlso TypeOf Me.ActiveControl Is TextBox Then
+                Call sub再検索()
+                dgvList.Focus()
+                Return True
+            End If
             Return MyBase.ProcessCmdKey(msg, keyData)
         End Function
 

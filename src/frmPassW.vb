@@ -8,21 +8,15 @@
 Namespace FrmPassWard
 
     Public Class frmPassW
-        Inherits Form
+        Inherits frmPickBase
 
         Public mintPassWord As Integer
 
         Private ReadOnly txtPass As New TextBox
 
         Public Sub New()
-            Me.Text = "パスワード入力"
-            Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+            sub画面設定(Me, "パスワード入力", True)
             Me.ClientSize = New Size(300, 110)
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.MaximizeBox = False
-            Me.MinimizeBox = False
-            Me.ShowInTaskbar = False
 
             txtPass.Location = New Point(120, 18)
             txtPass.Width = 150
@@ -31,7 +25,7 @@ Namespace FrmPassWard
             txtPass.TextAlign = HorizontalAlignment.Right
             Dim btnOK As New Button With {.Text = "確定", .Size = New Size(90, 30), .Location = New Point(84, 66)}
             Dim btnCancel As New Button With {.Text = "キャンセル", .Size = New Size(110, 30), .Location = New Point(180, 66)}
-            AddHandler btnOK.Click, Sub() sub確定()
+            AddHandler btnOK.Click, Sub() sub選択()
             AddHandler btnCancel.Click, Sub() subキャンセル()
             Me.Controls.AddRange(New Control() {New Label With {.Text = "パスワード:", .Location = New Point(8, 20), .Size = New Size(110, 22), .TextAlign = ContentAlignment.MiddleRight}, _
                                                 txtPass, btnOK, btnCancel})
@@ -46,7 +40,8 @@ Namespace FrmPassWard
             Me.ActiveControl = txtPass
         End Sub
 
-        Private Sub sub確定()
+        '確定 (Enter・確定ボタン)
+        Protected Overrides Sub sub選択()
             Dim intWork As Integer
             mintPassWord = If(Integer.TryParse(txtPass.Text.Trim, intWork), intWork, 0)
 
@@ -63,27 +58,13 @@ Namespace FrmPassWard
                 gobjTanto.fncTANTO_Check()
             End If
 
-            Me.DialogResult = If(blnOK, DialogResult.Yes, DialogResult.No)
-            Me.Close()
+            sub閉じる(If(blnOK, DialogResult.Yes, DialogResult.No))
         End Sub
 
-        Private Sub subキャンセル()
+        Protected Overrides Sub subキャンセル()
             mintPassWord = -1
-            Me.DialogResult = DialogResult.No
-            Me.Close()
+            sub閉じる(DialogResult.No)
         End Sub
-
-        Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-            Select Case keyData
-                Case Keys.Enter
-                    Call sub確定()
-                    Return True
-                Case Keys.Escape
-                    Call subキャンセル()
-                    Return True
-            End Select
-            Return MyBase.ProcessCmdKey(msg, keyData)
-        End Function
 
     End Class
 

@@ -10,7 +10,7 @@ Imports Oracle.DataAccess.Client
 Namespace FrmSyohn_Get
 
     Public Class frmSyohn_Get
-        Inherits Form
+        Inherits frmPickBase
 
         '入力
         Public mintInKaisya As Integer
@@ -26,30 +26,18 @@ Namespace FrmSyohn_Get
         Private ReadOnly dgvList As New DataGridView
 
         Public Sub New()
-            Me.Text = "商品検索"
-            Me.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+            sub画面設定(Me, "商品検索", False)
             Me.Size = New Size(860, 520)
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.MinimizeBox = False
-            Me.ShowInTaskbar = False
 
+            sub一覧設定(dgvList, AddressOf sub選択)
             With dgvList
                 .Dock = DockStyle.Fill
-                .ReadOnly = True
-                .AllowUserToAddRows = False
-                .AllowUserToDeleteRows = False
-                .AllowUserToResizeRows = False
-                .RowHeadersVisible = False
-                .MultiSelect = False
-                .SelectionMode = DataGridViewSelectionMode.FullRowSelect
-                .AutoGenerateColumns = False
                 .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "CD", .HeaderText = "JAN", .Width = 140})
                 .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "NM", .HeaderText = "商品名", .AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill})
                 .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "HINBAN", .HeaderText = "品番", .Width = 150})
                 .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "COLOR_DSP", .HeaderText = "カラー", .Width = 140})
                 .Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "SIZE_DSP", .HeaderText = "サイズ", .Width = 120})
             End With
-            AddHandler dgvList.CellDoubleClick, Sub(s, e) If e.RowIndex >= 0 Then sub選択()
 
             Dim pnlKey As New Panel With {.Dock = DockStyle.Top, .Height = 36}
             txtKey.Location = New Point(120, 6)
@@ -59,18 +47,9 @@ Namespace FrmSyohn_Get
             pnlKey.Controls.AddRange(New Control() {New Label With {.Text = "検索文字:", .Location = New Point(8, 9), .Size = New Size(110, 22), .TextAlign = ContentAlignment.MiddleRight}, txtKey, btnFind, _
                                                     New Label With {.Text = "（商品名・品番・JAN に含む文字）", .Location = New Point(516, 9), .AutoSize = True}})
 
-            Dim pnlButton As New Panel With {.Dock = DockStyle.Bottom, .Height = 44, .Width = Me.ClientSize.Width}
-            Dim btnOK As New Button With {.Text = "選択", .Size = New Size(100, 30), .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
-            Dim btnCancel As New Button With {.Text = "キャンセル", .Size = New Size(110, 30), .Anchor = AnchorStyles.Top Or AnchorStyles.Right}
-            btnOK.Location = New Point(Me.ClientSize.Width - 224, 7)
-            btnCancel.Location = New Point(Me.ClientSize.Width - 118, 7)
-            AddHandler btnOK.Click, Sub() sub選択()
-            AddHandler btnCancel.Click, Sub() subキャンセル()
-            pnlButton.Controls.AddRange(New Control() {btnOK, btnCancel})
-
             Me.Controls.Add(dgvList)
             Me.Controls.Add(pnlKey)
-            Me.Controls.Add(pnlButton)
+            subボタン欄(Me, "選択", AddressOf sub選択, AddressOf subキャンセル)
         End Sub
 
         '表示の度に、検索文字を消して一覧を作る
@@ -103,16 +82,7 @@ Namespace FrmSyohn_Get
                 cmd.Parameters.Add("KEY", "%" & txtKey.Text.Trim & "%")
             End If
             cmd.CommandText = strSQL & " order by S.HINBAN, S.CD"
-
-            Dim dtb As New DataTable
-            Try
-                Dim dap As New OracleDataAdapter(cmd)
-                dap.Fill(dtb)
-            Catch ex As Exception
-                gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-            Finally
-                cmd.Dispose()
-            End Try
+            Dim dtb As DataTable = fnc一覧読込(cmd, strSQL)
 
             '表示用のカラー・サイズ
             dtb.Columns.Add("COLOR_DSP", GetType(String))
@@ -132,39 +102,25 @@ Namespace FrmSyohn_Get
             Return intNo.ToString.PadLeft(4) & " : " & If(IsDBNull(objNoName), "", objNoName.ToString.Trim)
         End Function
 
-        Private Sub sub選択()
+        Protected Overrides Sub sub選択()
             If dgvList.CurrentRow Is Nothing Then Exit Sub
             mlngOutCD = CLng(CType(dgvList.CurrentRow.DataBoundItem, DataRowView)("CD"))
             mblnOutFlag = True
-            Me.DialogResult = DialogResult.OK
-            Me.Close()
+            sub閉じる(DialogResult.OK)
         End Sub
 
-        Private Sub subキャンセル()
+        Protected Overrides Sub subキャンセル()
             mblnOutFlag = False
-            Me.DialogResult = DialogResult.Cancel
-            Me.Close()
+            sub閉じる(DialogResult.Cancel)
         End Sub
 
+        '検索文字の Enter は検索して一覧へ、↓は一覧へ
         Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-            Select Case keyData
-                Case Keys.Enter
-                    If Me.ActiveControl Is txtKey Then
-                        Call subList表示()
-                        dgvList.Focus()
-                    Else
-                        Call sub選択()
-                    End If
-                    Return True
-                Case Keys.Down
-                    If Me.ActiveControl Is txtKey Then
-                        dgvList.Focus()
-                        Return True
-                    End If
-                Case Keys.Escape
-                    Call subキャンセル()
-                    Return True
-            End Select
+            If Me.ActiveControl Is txtKey AndAlso (keyData = Keys.Enter OrElse keyData = Keys.Down) Then
+                If keyData = Keys.Enter Then Call subList表示()
+                dgvList.Focus()
+                Return True
+            End If
             Return MyBase.ProcessCmdKey(msg, keyData)
         End Function
 

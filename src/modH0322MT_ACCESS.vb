@@ -27,14 +27,10 @@ Public Module modH0322MT_ACCESS
     ''' </summary>
     Public Function fncInitDB() As String
         Dim strSQL As String = "SELECT SYSKEY, SYSVAL FROM SYSTM WHERE KAISYA = :KAISYA"
-        Dim dtb As New DataTable
+        Dim dtb As DataTable
 
         Try
-            Using cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", gintIni会社)
-                Call New OracleDataAdapter(cmd).Fill(dtb)
-            End Using
+            dtb = New clsSITZ.ClsDBCmd().fncTable(strSQL, "KAISYA", gintIni会社)
         Catch ex As Exception
             gobjCommDB.psbログ出力("ERR " & gstrPGMID & " " & ex.Message & " SQL=" & strSQL)
             Return "システム設定の読み込みに失敗しました。" & vbCrLf & ex.Message
@@ -96,6 +92,7 @@ Public Module modH0322MT_ACCESS
     ''' </summary>
     Public Function fncGetSameJanFromSyohn(ByVal udtMeisai As clsSITZ.ClsSITZ.Data_M, ByVal intTenpo As Integer) As Long
         Dim strSQL As String
+        Dim lngCD As Long = 0
 
         If gintJan2Type <= 0 Then Return 0
 
@@ -105,30 +102,13 @@ Public Module modH0322MT_ACCESS
                  If(gblnSizeNameType, " AND SSIZE = :SSIZE", " AND SIZENO = :SIZENO") &
                  If(gintJan2Type = 2, " AND BUMON = :BUMON AND DKIN = :DKIN AND UKIN = :UKIN", "") &
                  " ORDER BY CD"
-        Try
-            Using cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-                cmd.BindByName = True
-                With udtMeisai
-                    cmd.Parameters.Add("KAISYA", gintIni会社)
-                    cmd.Parameters.Add("TENPO", fncSyohnTenpo(intTenpo))
-                    cmd.Parameters.Add("MAKER", .intMAKER)
-                    cmd.Parameters.Add("HINBAN", If(.strHINBAN, "").Trim)
-                    cmd.Parameters.Add("COLOR", If(.strCOLONAME, "").Trim)
-                    cmd.Parameters.Add("COLONO", .intCOLONO)
-                    cmd.Parameters.Add("SSIZE", If(.strSIZENAME, "").Trim)
-                    cmd.Parameters.Add("SIZENO", .intSIZENO)
-                    cmd.Parameters.Add("BUMON", .intBUMON)
-                    cmd.Parameters.Add("DKIN", .decDKIN)
-                    cmd.Parameters.Add("UKIN", .decUKIN)
-                End With
-                Using dr As OracleDataReader = cmd.ExecuteReader()
-                    If dr.Read() Then Return CLng(dr("CD"))
-                End Using
-            End Using
-        Catch ex As Exception
-            gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-        End Try
-        Return 0
+        With udtMeisai
+            clsSITZ.ClsDBCmd.fncReadRow(strSQL, Sub(dr) lngCD = CLng(dr("CD")),
+                "KAISYA", gintIni会社, "TENPO", fncSyohnTenpo(intTenpo), "MAKER", .intMAKER, "HINBAN", If(.strHINBAN, "").Trim,
+                "COLOR", If(.strCOLONAME, "").Trim, "COLONO", .intCOLONO, "SSIZE", If(.strSIZENAME, "").Trim, "SIZENO", .intSIZENO,
+                "BUMON", .intBUMON, "DKIN", .decDKIN, "UKIN", .decUKIN)
+        End With
+        Return lngCD
     End Function
 
     ''' <summary>
@@ -171,51 +151,34 @@ Public Module modH0322MT_ACCESS
 
     'COUNTER の 'JAN' を 1 進めて返す。lngMax を超えたら 1 に戻す。失敗 0、1 に戻せない時 -2
     Private Function fncNextJanNo(ByVal lngMax As Long) As Long
-        Dim strSQL As String = ""
+        Dim db As New clsSITZ.ClsDBCmd
         Dim lngNo As Long
         Dim trn As OracleTransaction = Nothing
 
         Try
             trn = gobjCommDB.mcnnMate.BeginTransaction()
-            Using cmd As New OracleCommand("", gobjCommDB.mcnnMate)
-                cmd.Transaction = trn
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", gintIni会社)
-                cmd.Parameters.Add("CNTKEY", "JAN")
+            db.mcmd.Transaction = trn
+            lngNo = db.fncCounter(gintIni会社, "JAN")
 
-                strSQL = "UPDATE COUNTER SET CNTNO = CNTNO + 1 WHERE KAISYA = :KAISYA AND CNTKEY = :CNTKEY"
-                cmd.CommandText = strSQL
-                If cmd.ExecuteNonQuery() = 0 Then
-                    strSQL = "INSERT INTO COUNTER (KAISYA, CNTKEY, CNTNO) VALUES (:KAISYA, :CNTKEY, 1)"
-                    cmd.CommandText = strSQL
-                    cmd.ExecuteNonQuery()
+            If lngNo > lngMax Then
+                '桁あふれ: 1 に戻す
+                Dim intCnt As Integer = -1
+                Try
+                    intCnt = db.fncExec("UPDATE COUNTER SET CNTNO = 1 WHERE KAISYA = :KAISYA AND CNTKEY = :CNTKEY", "KAISYA", gintIni会社, "CNTKEY", "JAN")
+                Catch ex As Exception
+                    gobjCommDB.psbログ出力ERR(gstrPGMID, db.mstrSQL, ex)
+                End Try
+                If intCnt <> 1 Then
+                    trn.Rollback()
+                    Return -2
                 End If
-                strSQL = "SELECT CNTNO FROM COUNTER WHERE KAISYA = :KAISYA AND CNTKEY = :CNTKEY"
-                cmd.CommandText = strSQL
-                lngNo = CLng(cmd.ExecuteScalar())
-
-                If lngNo > lngMax Then
-                    '桁あふれ: 1 に戻す
-                    strSQL = "UPDATE COUNTER SET CNTNO = 1 WHERE KAISYA = :KAISYA AND CNTKEY = :CNTKEY"
-                    cmd.CommandText = strSQL
-                    Dim intCnt As Integer = -1
-                    Try
-                        intCnt = cmd.ExecuteNonQuery()
-                    Catch ex As Exception
-                        gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-                    End Try
-                    If intCnt <> 1 Then
-                        trn.Rollback()
-                        Return -2
-                    End If
-                    lngNo = 1
-                End If
-            End Using
+                lngNo = 1
+            End If
             trn.Commit()
             Return lngNo
         Catch ex As Exception
             If trn IsNot Nothing Then trn.Rollback()
-            gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
+            gobjCommDB.psbログ出力ERR(gstrPGMID, db.mstrSQL, ex)
             Return 0
         End Try
     End Function
@@ -233,12 +196,7 @@ Public Module modH0322MT_ACCESS
     Private Function fncJanUsed(ByVal lngJAN As Long) As Boolean
         Dim strSQL As String = "SELECT COUNT(*) FROM SYOHN WHERE KAISYA = :KAISYA AND CD = :CD"
         Try
-            Using cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", gintIni会社)
-                cmd.Parameters.Add("CD", lngJAN)
-                Return CLng(cmd.ExecuteScalar()) > 0
-            End Using
+            Return CLng(New clsSITZ.ClsDBCmd().fncScalar(strSQL, "KAISYA", gintIni会社, "CD", lngJAN)) > 0
         Catch ex As Exception
             gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
             Return True
@@ -246,7 +204,7 @@ Public Module modH0322MT_ACCESS
     End Function
 
     '商品を全店共通で持つ時は店舗 0
-    Private Function fncSyohnTenpo(ByVal intTenpo As Integer) As Integer
+    Friend Function fncSyohnTenpo(ByVal intTenpo As Integer) As Integer
         Return If(gintSyohnTenpoLock <> 0, 0, intTenpo)
     End Function
 #End Region
@@ -396,16 +354,8 @@ Public Module modH0322MT_ACCESS
         Dim strSQL As String = "SELECT S.BARACD, S.KOSU, Y.CD AS SYOHNCD, Y.DELDATE FROM SETMF S" &
                                " LEFT JOIN SYOHN Y ON Y.KAISYA = S.KAISYA AND Y.TENPO = :TENPO AND Y.CD = S.BARACD" &
                                " WHERE S.KAISYA = :KAISYA AND S.CD = :CD ORDER BY S.GYO"
-        Dim dtb As New DataTable
         Try
-            Using cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", gintIni会社)
-                cmd.Parameters.Add("TENPO", fncSyohnTenpo(intTenpo))
-                cmd.Parameters.Add("CD", lngJAN)
-                Call New OracleDataAdapter(cmd).Fill(dtb)
-            End Using
-            Return dtb
+            Return New clsSITZ.ClsDBCmd().fncTable(strSQL, "KAISYA", gintIni会社, "TENPO", fncSyohnTenpo(intTenpo), "CD", lngJAN)
         Catch ex As Exception
             gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
             Return Nothing
@@ -418,25 +368,13 @@ Public Module modH0322MT_ACCESS
     ''' 商品の初回仕入日 (SSDATE)・最終仕入日 (ESDATE)・発注残数 (HKOSU) を読む。商品が無い・読めない時 False。
     ''' </summary>
     Public Function fncGet_SS_ES_DATE(ByVal udtKey As clsSITZ.ClsSITZ.Data_Key, ByVal lngJAN As Long, ByRef intSSDATE As Integer, ByRef intESDATE As Integer, ByRef decZKOSU As Decimal) As Boolean
-        Dim strSQL As String = "SELECT SSDATE, ESDATE, HKOSU FROM SYOHN WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD"
-        Try
-            Using cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", gintIni会社)
-                cmd.Parameters.Add("TENPO", fncSyohnTenpo(udtKey.intTENPO))
-                cmd.Parameters.Add("CD", lngJAN)
-                Using dr As OracleDataReader = cmd.ExecuteReader()
-                    If Not dr.Read() Then Return False
-                    intSSDATE = If(IsDBNull(dr("SSDATE")), 0, CInt(dr("SSDATE")))
-                    intESDATE = If(IsDBNull(dr("ESDATE")), 0, CInt(dr("ESDATE")))
-                    decZKOSU = If(IsDBNull(dr("HKOSU")), 0D, CDec(dr("HKOSU")))
-                End Using
-            End Using
-            Return True
-        Catch ex As Exception
-            gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
-            Return False
-        End Try
+        Dim row As DataRow = Nothing
+        If Not clsSITZ.ClsDBCmd.fncReadRow("SELECT SSDATE, ESDATE, HKOSU FROM SYOHN WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD",
+                                           Sub(dr) row = dr, "KAISYA", gintIni会社, "TENPO", fncSyohnTenpo(udtKey.intTENPO), "CD", lngJAN) Then Return False
+        intSSDATE = fncInt(row("SSDATE"))
+        intESDATE = fncInt(row("ESDATE"))
+        decZKOSU = fncDec(row("HKOSU"))
+        Return True
     End Function
 
     ''' <summary>
@@ -445,43 +383,29 @@ Public Module modH0322MT_ACCESS
     ''' それ以外は読んだ日付に伝票の処理日を含める。decZKOSU = -99999 は発注残数を変えない。
     ''' </summary>
     Public Function fncUpDate_SS_ES_DATE(ByVal udtKey As clsSITZ.ClsSITZ.Data_Key, ByVal lngJAN As Long, ByVal intSSDATE As Integer, ByVal intESDATE As Integer, ByVal decZKOSU As Decimal) As Integer
-        Dim strSQL As String = ""
+        Dim db As New clsSITZ.ClsDBCmd
         Dim intTenpo As Integer = fncSyohnTenpo(udtKey.intTENPO)
 
         Try
-            Using cmd As New OracleCommand("", gobjCommDB.mcnnMate)
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", gintIni会社)
-                cmd.Parameters.Add("TENPO", intTenpo)
-                cmd.Parameters.Add("CD", lngJAN)
+            If intSSDATE = 999 Then
+                Dim row As DataRow = db.fncTable("SELECT MIN(H.S_DATE) AS SSDATE, MAX(H.S_DATE) AS ESDATE FROM SITZ H" &
+                                                 " INNER JOIN SITZM M ON M.KAISYA = H.KAISYA AND M.SEQ = H.SEQ" &
+                                                 " WHERE M.KAISYA = :KAISYA AND M.JAN = :CD AND H.KUBN IN (1, 11)" &
+                                                 " AND M.CHKDELETE = 0 AND (:TENPO = 0 OR H.TENPO = :TENPO)",
+                                                 "KAISYA", gintIni会社, "TENPO", intTenpo, "CD", lngJAN).Rows(0)
+                intSSDATE = fncInt(row("SSDATE"))
+                intESDATE = fncInt(row("ESDATE"))
+            ElseIf udtKey.intS_DATE > 0 Then
+                If intSSDATE = 0 OrElse udtKey.intS_DATE < intSSDATE Then intSSDATE = udtKey.intS_DATE
+                If udtKey.intS_DATE > intESDATE Then intESDATE = udtKey.intS_DATE
+            End If
 
-                If intSSDATE = 999 Then
-                    strSQL = "SELECT MIN(H.S_DATE) AS SSDATE, MAX(H.S_DATE) AS ESDATE FROM SITZ H" &
-                             " INNER JOIN SITZM M ON M.KAISYA = H.KAISYA AND M.SEQ = H.SEQ" &
-                             " WHERE M.KAISYA = :KAISYA AND M.JAN = :CD AND H.KUBN IN (1, 11)" &
-                             " AND M.CHKDELETE = 0 AND (:TENPO = 0 OR H.TENPO = :TENPO)"
-                    cmd.CommandText = strSQL
-                    Using dr As OracleDataReader = cmd.ExecuteReader()
-                        dr.Read()
-                        intSSDATE = If(IsDBNull(dr("SSDATE")), 0, CInt(dr("SSDATE")))
-                        intESDATE = If(IsDBNull(dr("ESDATE")), 0, CInt(dr("ESDATE")))
-                    End Using
-                ElseIf udtKey.intS_DATE > 0 Then
-                    If intSSDATE = 0 OrElse udtKey.intS_DATE < intSSDATE Then intSSDATE = udtKey.intS_DATE
-                    If udtKey.intS_DATE > intESDATE Then intESDATE = udtKey.intS_DATE
-                End If
-
-                cmd.Parameters.Add("SSDATE", intSSDATE)
-                cmd.Parameters.Add("ESDATE", intESDATE)
-                cmd.Parameters.Add("HKOSU", decZKOSU)
-                strSQL = "UPDATE SYOHN SET SSDATE = :SSDATE, ESDATE = :ESDATE" &
-                         If(decZKOSU = -99999D, "", ", HKOSU = :HKOSU") &
-                         " WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD"
-                cmd.CommandText = strSQL
-                Return cmd.ExecuteNonQuery()
-            End Using
+            Return db.fncExec("UPDATE SYOHN SET SSDATE = :SSDATE, ESDATE = :ESDATE" &
+                              If(decZKOSU = -99999D, "", ", HKOSU = :HKOSU") &
+                              " WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD",
+                              "KAISYA", gintIni会社, "TENPO", intTenpo, "CD", lngJAN, "SSDATE", intSSDATE, "ESDATE", intESDATE, "HKOSU", decZKOSU)
         Catch ex As Exception
-            gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
+            gobjCommDB.psbログ出力ERR(gstrPGMID, db.mstrSQL, ex)
             Return -1
         End Try
     End Function
@@ -555,15 +479,8 @@ Public Module modH0322MT_ACCESS
         Dim frm As frmH0322MT = TryCast(objFP.FindForm(), frmH0322MT)
         Dim intStart As Integer = 0
 
-        mdtbPrt = New DataTable
         Try
-            Using cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", mintPrtKaisya)
-                cmd.Parameters.Add("TENPO", mintPrtTenpo)
-                cmd.Parameters.Add("SEQ", mintPrtSEQ)
-                Call New OracleDataAdapter(cmd).Fill(mdtbPrt)
-            End Using
+            mdtbPrt = New clsSITZ.ClsDBCmd().fncTable(strSQL, "KAISYA", mintPrtKaisya, "TENPO", mintPrtTenpo, "SEQ", mintPrtSEQ)
         Catch ex As Exception
             gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
             MessageBox.Show("印刷データの読み込みに失敗しました。" & vbCrLf & ex.Message, "確認", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -726,11 +643,12 @@ Public Module modH0322MT_ACCESS
         Return If(IsDBNull(obj), "", obj.ToString.Trim)
     End Function
 
-    Private Function fncInt(ByVal obj As Object) As Integer
+    'DB の値 (NULL は 0)
+    Friend Function fncInt(ByVal obj As Object) As Integer
         Return If(IsDBNull(obj), 0, CInt(obj))
     End Function
 
-    Private Function fncDec(ByVal obj As Object) As Decimal
+    Friend Function fncDec(ByVal obj As Object) As Decimal
         Return If(IsDBNull(obj), 0D, CDec(obj))
     End Function
 
@@ -743,12 +661,7 @@ Public Module modH0322MT_ACCESS
 
         If frm IsNot Nothing Then mintPrtTenpo = fncCheck_CInt(frm.txtTenpo.Text)
         Try
-            Using cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", gintIni会社)
-                cmd.Parameters.Add("TENPO", mintPrtTenpo)
-                cmd.ExecuteNonQuery()
-            End Using
+            Call New clsSITZ.ClsDBCmd().fncExec(strSQL, "KAISYA", gintIni会社, "TENPO", mintPrtTenpo)
             Return True
         Catch ex As Exception
             gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)

@@ -19,11 +19,11 @@ INSERT INTO HACY (SEQ, KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP, DDATE, MEMO1) V
 INSERT INTO HACYM (KAISYA, SEQ, GYO, MGYO, TANTO, MAKER, BUMON, JAN, HINBAN, COLONO, COLONAME, SIZENO, SIZENAME, SIZEPAT,
                    KISETU, TOKUBAI, HAHOU, ITAK, TAXKUBN, TAXNO, TAXRATE, TAXNO_D, TAXRATE_D, KOSU, DKIN, DKINS, UKIN, UKINS,
                    GENKA, PRES, LABELNO, NDATE, NDATE1, SIKOSU, SIDATE, SIDENP, SIENDDATE, MEMO1, MEMO2) VALUES
- (1, 1, 1, 0, 1, 101, 10, 4901234500013, 'TS-100', 1, 'ホワイト', 2, 'M', 0, 2, 0, 2, 0, 0, 1, 10, 1, 10,
+ (1, 1, 1, 0, 1, 11, 10, 4901234500013, 'TS-100', 1, 'ホワイト', 2, 'M', 0, 2, 0, 2, 0, 0, 1, 10, 1, 10,
   10, 1000, 1100, 2000, 2200, 1000, 0, 1, 20261210, 0,  0,        0, 0, 0, '', ''),
- (1, 1, 2, 0, 1, 101, 10, 4901234500037, 'PS-200', 4, 'ブルー',   3, 'L', 0, 2, 0, 2, 0, 0, 1, 10, 1, 10,
+ (1, 1, 2, 0, 1, 11, 10, 4901234500037, 'PS-200', 4, 'ブルー',   3, 'L', 0, 2, 0, 2, 0, 0, 1, 10, 1, 10,
    6, 1800, 1980, 4000, 4400, 1800, 0, 1, 20261210, 0,  2, 20261205, 0, 0, '', ''),
- (1, 1, 3, 0, 1, 102, 20, 4901234500044, 'MG-300', 0, '',         0, '',  0, 9, 0, 2, 0, 0, 1, 10, 1, 10,
+ (1, 1, 3, 0, 1, 12, 20, 4901234500044, 'MG-300', 0, '',         0, '',  0, 9, 0, 2, 0, 0, 1, 10, 1, 10,
   12,  500,  550, 1200, 1320,  500, 0, 0, 20261210, 0,  0,        0, 0, 0, '', '');
 
 -- 発注 1 行目のタグ (DENPNO 33、SEQ = 発注の伝票番号)

@@ -18,7 +18,6 @@ Namespace GrapeCity.Win.MultiRow
 
         Public Sub New()
             InterceptArrowKeys = False              ' ↑↓ は行の移動に使う
-            TextAlign = HorizontalAlignment.Right
             BorderStyle = BorderStyle.None
             TabStop = False
         End Sub

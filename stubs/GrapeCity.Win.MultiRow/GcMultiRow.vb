@@ -42,6 +42,8 @@ Namespace GrapeCity.Win.MultiRow
         Private mblnMouseFocus As Boolean
         Private mblnReadOnly As Boolean
         Private menmScrollBars As ScrollBars = ScrollBars.Vertical
+        Private msngScaleX As Single = 1.0F                 ' フォームの自動拡大率 (テンプレートの座標に掛ける)
+        Private msngScaleY As Single = 1.0F
 
         Public Sub New()
             SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or
@@ -222,11 +224,11 @@ Namespace GrapeCity.Win.MultiRow
                 mintValidating -= 1
             End Try
             If e.Cancel Then
-                If Not mblnLeaving Then subFocusEditor(False)
+                If Not mblnLeaving Then subFocusEditor()
                 Return False
             End If
-            If Not mblnLeaving Then subRestoreFocus()
             EndEdit()
+            If Not mblnLeaving Then subRestoreFocus()
             Return True
         End Function
 
@@ -304,7 +306,8 @@ Namespace GrapeCity.Win.MultiRow
             If mobjEditCell IsNot Nothing Then Return True
             Dim cel As Cell = CurrentCell
             If cel Is Nothing OrElse mblnReadOnly OrElse cel.ReadOnly OrElse Not cel.Enabled OrElse Not cel.blnEditable Then Return False
-            Dim ctl As Control = mobjTxtEditor
+            Dim ctl As Control
+            Dim strText As String = If(blnWithText, cel.fncText(True), "")
             If TypeOf cel Is NumericUpDownCell Then
                 Dim num As NumericUpDownCell = CType(cel, NumericUpDownCell)
                 Dim decVal As Decimal = If(num.Value Is Nothing, 0D, CDec(num.Value))
@@ -314,13 +317,12 @@ Namespace GrapeCity.Win.MultiRow
                     .Maximum = num.Maximum
                     .Minimum = num.Minimum
                     .Value = Math.Min(Math.Max(decVal, num.Minimum), num.Maximum)
+                    .subSetText(strText)
                 End With
                 ctl = mobjNumEditor
-            End If
-            If ctl Is mobjNumEditor Then
-                mobjNumEditor.subSetText(If(blnWithText, cel.fncText(True), ""))
             Else
-                ctl.Text = If(blnWithText, cel.fncText(True), "")
+                mobjTxtEditor.Text = strText
+                ctl = mobjTxtEditor
             End If
             ctl.Font = Font
             ctl.ForeColor = If(cel.Style.ForeColor.IsEmpty, ForeColor, cel.Style.ForeColor)
@@ -330,7 +332,8 @@ Namespace GrapeCity.Win.MultiRow
             subPlaceEditor()
             ctl.Visible = True
             RaiseEvent EditingControlShowing(Me, New EditingControlShowingEventArgs(ctl))
-            subFocusEditor(blnWithText)
+            subFocusEditor()
+            If blnWithText Then fncEditBox().SelectAll() Else fncEditBox().SelectionStart = strText.Length
             Invalidate()
             Return True
         End Function
@@ -350,15 +353,9 @@ Namespace GrapeCity.Win.MultiRow
             Return mobjTxtEditor
         End Function
 
-        Private Sub subFocusEditor(blnSelectAll As Boolean)
-            If mobjEditCell Is Nothing Then Return
-            Dim txt As TextBox = fncEditBox()
-            txt.Focus()
-            If blnSelectAll Then
-                txt.SelectAll()
-            Else
-                txt.SelectionStart = txt.TextLength
-            End If
+        ' 編集コントロールへフォーカスを戻す (選択範囲はそのまま)
+        Private Sub subFocusEditor()
+            If mobjEditCell IsNot Nothing Then fncEditBox().Focus()
         End Sub
 
         Private Sub subPlaceEditor()
@@ -434,12 +431,11 @@ Namespace GrapeCity.Win.MultiRow
 
         Protected Overrides Sub OnGotFocus(e As EventArgs)
             MyBase.OnGotFocus(e)
-            Console.WriteLine("  #grid.GotFocus") 'DBG
             If mobjEditCell IsNot Nothing Then
                 ' 編集中にグリッドへフォーカスが来たら (Focus() / ActiveControl =) 編集コントロールへ戻す
                 If mintValidating = 0 Then
                     BeginInvoke(New MethodInvoker(Sub()
-                                                      If Focused AndAlso mobjEditCell IsNot Nothing Then subFocusEditor(False)
+                                                      If Focused AndAlso mobjEditCell IsNot Nothing Then subFocusEditor()
                                                   End Sub))
                 End If
             ElseIf mintCurRow < 0 AndAlso RowCount > 0 AndAlso Not mblnMouseFocus Then
@@ -454,31 +450,30 @@ Namespace GrapeCity.Win.MultiRow
         ''' </summary>
         Friend Sub subRestoreFocus()
             Dim frm As Form = FindForm()
-            If frm Is Nothing OrElse frm.ContainsFocus OrElse Not frm.Visible OrElse Not CanFocus Then Return
-            If mobjEditCell IsNot Nothing Then subFocusEditor(False) Else Focus()
+            If frm Is Nothing OrElse frm.ContainsFocus OrElse Not frm.Visible OrElse Not CanFocus OrElse
+                Application.OpenForms.Cast(Of Form)().Any(Function(f) f IsNot frm AndAlso f.Visible AndAlso f.Modal) Then Return
+            If mobjEditCell IsNot Nothing Then subFocusEditor() Else Focus()
         End Sub
 
-        Protected Overrides Sub OnLeave(e As EventArgs) 'DBG
-            MyBase.OnLeave(e) 'DBG
-            Console.WriteLine("  #grid.Leave") 'DBG
-        End Sub 'DBG
         Protected Overrides Sub OnLostFocus(e As EventArgs)
             MyBase.OnLostFocus(e)
-            Console.WriteLine("  #grid.LostFocus") 'DBG
             Invalidate()
         End Sub
 
         ''' <summary>
-        ''' フォーカスがグリッドの外へ出るときも編集中のセルを検証する。通れば確定、通らなければ編集を残したまま出す
-        ''' (フォーカス移動は止めない。同じ文字で出入りしても検証し直さない)
+        ''' フォーカスがグリッドの外へ出るときも編集中のセルを検証する。通れば確定、通らなければ編集を残し、
+        ''' 移動が終わってから編集コントロールへフォーカスを戻す (Mono は Validating の Cancel と、その中の Focus() で
+        ''' 検証を繰り返すため、移動そのものは止めない。同じ文字のまま出るときは検証し直さない)
         ''' </summary>
         Protected Overrides Sub OnValidating(e As CancelEventArgs)
             MyBase.OnValidating(e)
-            Console.WriteLine("  #grid.Validating editing=" & (mobjEditCell IsNot Nothing) & " v=" & mintValidating) 'DBG
             If mintValidating > 0 OrElse mobjEditCell Is Nothing OrElse mobjEditor.Text = mstrRejected Then Return
             mblnLeaving = True
             Try
-                If Not fncValidateCurrent() AndAlso mobjEditCell IsNot Nothing Then mstrRejected = mobjEditor.Text
+                If Not fncValidateCurrent() AndAlso mobjEditCell IsNot Nothing Then
+                    mstrRejected = mobjEditor.Text
+                    BeginInvoke(New MethodInvoker(Sub() subFocusEditor()))
+                End If
             Finally
                 mblnLeaving = False
             End Try
@@ -555,20 +550,37 @@ Namespace GrapeCity.Win.MultiRow
 #Region "配置・スクロール"
         Private Function fncRowHeight() As Integer
             If mobjTemplate Is Nothing Then Return 21
-            Return Math.Max(1, mobjTemplate.Row.Height)
+            Return Math.Max(1, CInt(mobjTemplate.Row.Height * msngScaleY))
         End Function
 
         Private Function fncHeaderHeight() As Integer
-            Return mobjHeaders.mlstSections.Sum(Function(s) s.Height)
+            Return mobjHeaders.mlstSections.Sum(Function(s) CInt(s.Height * msngScaleY))
         End Function
 
         Private Function fncVisibleRows() As Integer
             Return Math.Max(1, (ClientSize.Height - fncHeaderHeight()) \ fncRowHeight())
         End Function
 
+        ''' <summary>セルの位置と大きさ (フォームの自動拡大率を掛ける) + 行の上端 intY</summary>
+        Private Function fncScaled(cel As Cell, intY As Integer) As Rectangle
+            Dim intX As Integer = CInt(cel.Location.X * msngScaleX)
+            Dim intTop As Integer = CInt(cel.Location.Y * msngScaleY)
+            Return New Rectangle(intX, intY + intTop, CInt((cel.Location.X + cel.Size.Width) * msngScaleX) - intX,
+                                 CInt((cel.Location.Y + cel.Size.Height) * msngScaleY) - intTop)
+        End Function
+
+        Protected Overrides Sub ScaleControl(factor As SizeF, specified As BoundsSpecified)
+            MyBase.ScaleControl(factor, specified)
+            msngScaleX *= factor.Width
+            msngScaleY *= factor.Height
+            subUpdateScroll()
+            subPlaceEditor()
+            Invalidate()
+        End Sub
+
         Private Function fncCellRect(intRow As Integer, cel As Cell) As Rectangle
             Dim intY As Integer = fncHeaderHeight() + (intRow - mintTopRow) * fncRowHeight()
-            Return New Rectangle(cel.Location.X, intY + cel.Location.Y, cel.Size.Width, cel.Size.Height)
+            Return fncScaled(cel, intY)
         End Function
 
         Private Sub subScrollTo(intTop As Integer)
@@ -613,13 +625,13 @@ Namespace GrapeCity.Win.MultiRow
             g.Clear(BackColor)
             For Each sec As ColumnHeaderSection In mobjHeaders.mlstSections
                 For Each cel As Cell In sec.Cells
-                    Dim rc As New Rectangle(cel.Location.X, intY + cel.Location.Y, cel.Size.Width, cel.Size.Height)
+                    Dim rc As Rectangle = fncScaled(cel, intY)
                     g.FillRectangle(SystemBrushes.Control, rc)
                     g.DrawRectangle(SystemPens.ControlDark, rc.X, rc.Y, rc.Width - 1, rc.Height - 1)
                     TextRenderer.DrawText(g, cel.fncText(False), Font, rc, SystemColors.ControlText,
                                           TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter Or TextFormatFlags.WordBreak)
                 Next
-                intY += sec.Height
+                intY += CInt(sec.Height * msngScaleY)
             Next
             g.SetClip(New Rectangle(0, intY, ClientSize.Width, ClientSize.Height - intY))
             For intRow As Integer = mintTopRow To Math.Min(RowCount - 1, mintTopRow + fncVisibleRows())

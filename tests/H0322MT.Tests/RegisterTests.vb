@@ -10,7 +10,7 @@ Public Class RegisterTests
                 StartSlip(frm, "1", "990201")
                 EnterLine(frm, 0, "4901234500013", "2")
                 EnterLine(frm, 1, "4901234500051", "1")
-                For Each strCell As String() In {New String() {"MAKER", "103"}, New String() {"HINBAN", "NEW-1"}, New String() {"BUMON", "20"},
+                For Each strCell As String() In {New String() {"MAKER", "13"}, New String() {"HINBAN", "NEW-1"}, New String() {"BUMON", "20"},
                                                  New String() {"JAN_NM", "テスト品"}, New String() {"KOSU", "5"}, New String() {"DKIN", "300"},
                                                  New String() {"UKIN", "600"}, New String() {"TAG", "1"}}
                     Assert.True(EnterCell(frm, 2, strCell(0), strCell(1)), strCell(0))
@@ -40,7 +40,7 @@ Public Class RegisterTests
             Assert.Equal("1:1:2 2:1:1 3:1:5 4:1:2",
                          DbRows("SELECT GYO, LABELNO, KOSU FROM TAGTR WHERE KAISYA = 1 AND DENPNO = 36 AND SEQ = :SEQ ORDER BY GYO", "SEQ", intSEQ))
             Dim strToday As String = Today.ToString("yyyyMMdd")
-            Assert.Equal("テスト品:103:NEW-1:20:1:300:" & strToday,
+            Assert.Equal("テスト品:13:NEW-1:20:1:300:" & strToday,
                          DbRows("SELECT NM, MAKER, HINBAN, BUMON, SIIRE, DKIN, ESDATE FROM SYOHN WHERE KAISYA = 1 AND CD = :CD", "CD", lngNew))
             Assert.Equal(strToday, DbRows("SELECT ESDATE FROM SYOHN WHERE KAISYA = 1 AND CD = 4901234500013"))
         End Using
