@@ -121,26 +121,14 @@ Public Module ScreenHost
             For i As Integer = 0 To prm.Length - 1 Step 2
                 cmd.Parameters.Add(CStr(prm(i)), prm(i + 1))
             Next
-            Dim ret As Object = cmd.ExecuteScalar()
-            Return ret
+            Return cmd.ExecuteScalar()
         Finally
             cnn.Close()
         End Try
     End Function
 
     Public Sub DbExec(ByVal strSQL As String, ParamArray prm() As Object)
-        Dim cnn As New OracleConnection(gobjCommDB.Xml初期設定.XmlConnectString)
-        Try
-            cnn.Open()
-            Dim cmd As New OracleCommand(strSQL, cnn)
-            cmd.BindByName = True
-            For i As Integer = 0 To prm.Length - 1 Step 2
-                cmd.Parameters.Add(CStr(prm(i)), prm(i + 1))
-            Next
-            cmd.ExecuteNonQuery()
-        Finally
-            cnn.Close()
-        End Try
+        DbScalar(strSQL, prm)
     End Sub
 
 End Module
