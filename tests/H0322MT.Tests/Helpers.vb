@@ -1,4 +1,3 @@
-Imports System.IO
 Imports System.Reflection
 Imports GrapeCity.Win.MultiRow
 Imports Oracle.DataAccess.Client

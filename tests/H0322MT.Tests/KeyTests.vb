@@ -1,4 +1,3 @@
-Imports System.IO
 
 ''' <summary>[keys] 担当者変更、画面設定、中止・新規・終了、全取消・全解除。</summary>
 Public Class KeyTests

@@ -1,4 +1,3 @@
-Imports System.IO
 
 ''' <summary>[print] F9 で仕入伝票を印刷、Shift+F3 で印刷待ちを外す。</summary>
 Public Class PrintTests
