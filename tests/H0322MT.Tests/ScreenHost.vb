@@ -21,8 +21,20 @@ Public Module ScreenHost
 
     'テスト実行では Application.StartupPath がテストホストのフォルダ、clsCommDB.dll がシャドウコピーのフォルダになる。
     '製品はそこから INI・Label・clsCommDB.dll を読むので、初回に出力フォルダから写す
+    Private Declare Function XOpenDisplay Lib "libX11" (ByVal display As IntPtr) As IntPtr
+    Private Declare Function XCloseDisplay Lib "libX11" (ByVal display As IntPtr) As Integer
+
     Private Sub PrepareFolders()
         If mblnPrepared Then Exit Sub
+        'X サーバーが接続を受け付けるまで待つ (WinForms の初期化は一度失敗すると同じプロセスでは戻らない)
+        For i As Integer = 1 To 100
+            Dim ptrDisplay As IntPtr = XOpenDisplay(IntPtr.Zero)
+            If ptrDisplay <> IntPtr.Zero Then
+                XCloseDisplay(ptrDisplay)
+                Exit For
+            End If
+            Thread.Sleep(100)
+        Next
         Dim strBin As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
         Dim strDll As String = IO.Path.GetDirectoryName(GetType(clsCommDB.mclsCommDB).Assembly.Location)
         For Each strTo As String In {Application.StartupPath, strDll}
@@ -66,7 +78,7 @@ Public Module ScreenHost
         th.SetApartmentState(ApartmentState.STA)
         th.Start()
         th.Join()
-        If errTest IsNot Nothing Then Throw New Exception(errTest.Message & " / dialogs: " & String.Join(" | ", Seen), errTest)
+        If errTest IsNot Nothing Then Throw New Exception(errTest.Message & " DISPLAY=" & Environment.GetEnvironmentVariable("DISPLAY") & " XAUTHORITY=" & Environment.GetEnvironmentVariable("XAUTHORITY") & " / dialogs: " & String.Join(" | ", Seen), errTest)
     End Sub
 
     Public Sub Pump(Optional ByVal intCount As Integer = 5)
