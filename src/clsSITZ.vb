@@ -259,10 +259,7 @@ Namespace clsSITZ
                 Next
                 db.fncExec("delete from TAGTR where KAISYA = :KAISYA and DENPNO = :DENPNO and SEQ = :SEQ",
                            "KAISYA", mintKaisya, "DENPNO", C_DENPNO, "SEQ", mudtKey.intSEQ)
-                db.fncExec("delete from SITZM where KAISYA = :KAISYA and SEQ = :SEQ", "KAISYA", mintKaisya, "SEQ", mudtKey.intSEQ)
-                If db.fncExec("delete from SITZ where KAISYA = :KAISYA and SEQ = :SEQ", "KAISYA", mintKaisya, "SEQ", mudtKey.intSEQ) = 0 Then
-                    Throw New ApplicationException("伝票がありません SEQ=" & mudtKey.intSEQ.ToString)
-                End If
+                sub伝票削除(db)
                 trn.Commit()
                 Return True
             Catch ex As Exception
@@ -299,10 +296,7 @@ Namespace clsSITZ
                     For intI As Integer = 1 To intMax
                         intNext = Math.Max(intNext, mudtM(intI).intGYO)
                     Next
-                    db.fncExec("delete from SITZM where KAISYA = :KAISYA and SEQ = :SEQ", "KAISYA", mintKaisya, "SEQ", mudtKey.intSEQ)
-                    If db.fncExec("delete from SITZ where KAISYA = :KAISYA and SEQ = :SEQ", "KAISYA", mintKaisya, "SEQ", mudtKey.intSEQ) = 0 Then
-                        Throw New ApplicationException("伝票がありません SEQ=" & mudtKey.intSEQ.ToString)
-                    End If
+                    sub伝票削除(db)
                 Else
                     mudtKey.intSEQ = CInt(db.fncCounter(mintKaisya, "SITZ_SEQ"))
                 End If
@@ -389,6 +383,14 @@ Namespace clsSITZ
             Next
             Return True
         End Function
+
+        'mudtKey.intSEQ の明細と伝票を消す (伝票が無ければ例外)
+        Private Sub sub伝票削除(ByVal db As ClsDBCmd)
+            db.fncExec("delete from SITZM where KAISYA = :KAISYA and SEQ = :SEQ", "KAISYA", mintKaisya, "SEQ", mudtKey.intSEQ)
+            If db.fncExec("delete from SITZ where KAISYA = :KAISYA and SEQ = :SEQ", "KAISYA", mintKaisya, "SEQ", mudtKey.intSEQ) = 0 Then
+                Throw New ApplicationException("伝票がありません SEQ=" & mudtKey.intSEQ.ToString)
+            End If
+        End Sub
 
         '登録済の明細行 (構成品を除く) の行番号・数量・発注の結び付き
         Private Function fnc登録済明細(ByVal db As ClsDBCmd) As DataTable
