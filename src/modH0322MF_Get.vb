@@ -1,5 +1,3 @@
-Imports Oracle.DataAccess.Client
-
 ''' <summary>
 ''' マスタ表（列 CD, NM）の読み込みとコンボボックスへの表示、名称の取得。
 ''' コンボの i 番目の項目 = 表の i 行目（フォームは SelectedIndex で表の行を読む）。
@@ -11,20 +9,14 @@ Module modH0322MF_Get
     ''' 読めないときはログとメッセージを出し、空の表を返す。
     ''' </summary>
     Private Function fncGetMaster(ByVal strTable As String, ByVal intKubun As Integer, ByVal cbo As ComboBox) As DataTable
-        Dim dtb As New DataTable
+        Dim dtb As DataTable
         Dim strSQL As String = "SELECT CD, NM FROM " & strTable & " WHERE KAISYA = :KAISYA"
 
         If intKubun >= 0 Then strSQL &= " AND KUBN = :KUBN"
         strSQL &= " ORDER BY CD"
 
         Try
-            Using cmd As New OracleCommand(strSQL, gobjCommDB.mcnnMate)
-                cmd.BindByName = True
-                cmd.Parameters.Add("KAISYA", gintIni会社)
-                If intKubun >= 0 Then cmd.Parameters.Add("KUBN", intKubun)
-                Dim dap As New OracleDataAdapter(cmd)
-                dap.Fill(dtb)
-            End Using
+            dtb = New clsSITZ.ClsDBCmd().fncTable(strSQL, If(intKubun >= 0, New Object() {"KAISYA", gintIni会社, "KUBN", intKubun}, New Object() {"KAISYA", gintIni会社}))
         Catch ex As Exception
             gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
             MessageBox.Show(strTable & " の読み込みに失敗しました。" & vbNewLine & ex.Message, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
