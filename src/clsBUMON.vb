@@ -22,7 +22,7 @@ Namespace clsBUMON
             Return clsSITZ.ClsDBCmd.fncReadRow("select NM, SIRTAX, URITAX, IKUBN, TAXNO1, TAXNO2, TAXNOD from BUMON where KAISYA = :KAISYA and CD = :CD",
                 Sub(dr)
                     With mudtBUMON(0)
-                        .mstrNM = If(IsDBNull(dr("NM")), "", dr("NM").ToString)
+                        .mstrNM = fncStr(dr("NM"))
                         .mintSIRTAX = fncInt(dr("SIRTAX"))
                         .mintURITAX = fncInt(dr("URITAX"))
                         .mintIKUBN = fncInt(dr("IKUBN"))

@@ -23,7 +23,7 @@ Namespace clsSIIRE
             Return clsSITZ.ClsDBCmd.fncReadRow("select NM, SOUGAKU, TAXKUBN, TAXCOMP, HAKUBN, HAHOU, DKEI_COMP, UKEI_COMP from SIIRE where KAISYA = :KAISYA and CD = :CD",
                 Sub(dr)
                     With mudtSIIRE(0)
-                        .mstrNM = If(IsDBNull(dr("NM")), "", dr("NM").ToString)
+                        .mstrNM = fncStr(dr("NM"))
                         .mintSOUGAKU = fncInt(dr("SOUGAKU"))
                         .mintTAXKUBN = fncInt(dr("TAXKUBN"))
                         .mintTAXCOMP = fncInt(dr("TAXCOMP"))

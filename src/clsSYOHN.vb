@@ -106,11 +106,6 @@ Namespace clsSYOHN
                                                Nothing, "KAISYA", mintKaisya, "TENPO", fncSyohnTenpo(mintTenpo), "CD", mlngCd)
         End Function
 
-        Private Function fncStr(ByVal obj As Object) As String
-            If IsDBNull(obj) Then Return ""
-            Return obj.ToString
-        End Function
-
     End Class
 
 End Namespace

@@ -13,9 +13,9 @@ Namespace clsTANTO
         Public Function fncTANTO_Check() As Boolean
             Return clsSITZ.ClsDBCmd.fncReadRow("select NM, PASSWORD, TLEVEL from TANTO where KAISYA = :KAISYA and CD = :CD",
                 Sub(dr)
-                    mstrTANTO_Name = If(IsDBNull(dr("NM")), "", dr("NM").ToString)
-                    mintPassWord = If(IsDBNull(dr("PASSWORD")), 0, CInt(dr("PASSWORD")))
-                    mintLevel = If(IsDBNull(dr("TLEVEL")), 0, CInt(dr("TLEVEL")))
+                    mstrTANTO_Name = fncStr(dr("NM"))
+                    mintPassWord = fncInt(dr("PASSWORD"))
+                    mintLevel = fncInt(dr("TLEVEL"))
                 End Sub, "KAISYA", mintKAISYA, "CD", mlngCD)
         End Function
 

@@ -12,7 +12,7 @@ Namespace clsTAXMF
         Public Function GetTaxInfo(ByVal intTaxNo As Integer, ByVal intDate As Integer) As TaxInfo
             Dim objTax As TaxInfo = Nothing
             clsSITZ.ClsDBCmd.fncReadRow("select RITU from TAXMF where TAXNO = :TAXNO and SDATE <= :SDATE order by SDATE desc",
-                Sub(dr) objTax = New TaxInfo With {.RITU = If(IsDBNull(dr("RITU")), 0D, CDec(dr("RITU")))},
+                Sub(dr) objTax = New TaxInfo With {.RITU = fncDec(dr("RITU"))},
                 "TAXNO", intTaxNo, "SDATE", intDate)
             Return objTax
         End Function

@@ -66,7 +66,7 @@ Public Class frmCM
         If Not Long.TryParse(strCD.Trim, lngCD) Then Return If(strCD.Trim = "", "", "未登録")
         If lngCD = 0 Then Return ""
         For Each dr As DataRow In mdtbCM.Rows
-            If Not IsDBNull(dr("CD")) AndAlso CLng(dr("CD")) = lngCD Then Return If(IsDBNull(dr("NM")), "", dr("NM").ToString.Trim)
+            If Not IsDBNull(dr("CD")) AndAlso CLng(dr("CD")) = lngCD Then Return fncStr(dr("NM")).Trim
         Next
         Return "未登録"
     End Function

@@ -139,8 +139,8 @@ Namespace FrmDENP_Get
             For Each dr As DataRow In dtb.Rows
                 dr("S_DATE_DSP") = Format(fncInt(dr("S_DATE")), "0000/00/00")
                 dr("DDATE_DSP") = Format(fncInt(dr("DDATE")), "0000/00/00")
-                dr("TENPO_DSP") = fncInt(dr("TENPO")).ToString & " " & If(IsDBNull(dr("TENPONM")), "", dr("TENPONM").ToString.Trim)
-                dr("SIIRE_DSP") = fncInt(dr("SIIRE")).ToString & " " & If(IsDBNull(dr("SIIRENM")), "", dr("SIIRENM").ToString.Trim)
+                dr("TENPO_DSP") = fncInt(dr("TENPO")).ToString & " " & fncStr(dr("TENPONM")).Trim
+                dr("SIIRE_DSP") = fncInt(dr("SIIRE")).ToString & " " & fncStr(dr("SIIRENM")).Trim
                 dr("KUBN_DSP") = fnc区分名(fncInt(dr("KUBN")))
             Next
             dgvList.DataSource = dtb

@@ -158,7 +158,7 @@ Namespace FrmMs_Get
             If dgvList.CurrentRow Is Nothing Then Exit Sub
             Dim drv As DataRowView = CType(dgvList.CurrentRow.DataBoundItem, DataRowView)
             mlngOutCD = CLng(drv("CD"))
-            mstrOutNM = If(IsDBNull(drv("NM")), "", drv("NM").ToString)
+            mstrOutNM = fncStr(drv("NM"))
             mblnOutFlag = True
             sub閉じる(DialogResult.OK)
         End Sub

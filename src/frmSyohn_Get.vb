@@ -96,10 +96,10 @@ Namespace FrmSyohn_Get
 
         Private Function fnc名称表示(ByVal blnNameType As Boolean, ByVal objName As Object, ByVal objNo As Object, ByVal objNoName As Object) As String
             If blnNameType Then
-                Return If(IsDBNull(objName), "", objName.ToString.Trim)
+                Return fncStr(objName).Trim
             End If
-            Dim intNo As Integer = If(IsDBNull(objNo), 0, CInt(objNo))
-            Return intNo.ToString.PadLeft(4) & " : " & If(IsDBNull(objNoName), "", objNoName.ToString.Trim)
+            Dim intNo As Integer = fncInt(objNo)
+            Return intNo.ToString.PadLeft(4) & " : " & fncStr(objNoName).Trim
         End Function
 
         Protected Overrides Sub sub選択()

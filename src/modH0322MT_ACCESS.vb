@@ -41,7 +41,7 @@ Public Module modH0322MT_ACCESS
         End If
 
         For Each row As DataRow In dtb.Rows
-            Dim strVal As String = If(IsDBNull(row("SYSVAL")), "", row("SYSVAL").ToString.Trim)
+            Dim strVal As String = fncStr(row("SYSVAL")).Trim
             Dim intVal As Integer = CInt(Val(strVal))
             Dim blnVal As Boolean = (intVal <> 0)
 
@@ -563,12 +563,12 @@ Public Module modH0322MT_ACCESS
             g.DrawString("頁 " & (mintPage + 1).ToString & " / " & mlstPage.Count.ToString, mfntPrt, Brushes.Black, New RectangleF(rc.Left, sngY, rc.Width, sngH), sfRight)
             sngY += fntTitle.GetHeight(g) * 1.6F
 
-            g.DrawString("店舗　：" & fncInt(rowH("TENPO")).ToString & " " & fncStr(rowH("TENPONM")) &
-                         "　　仕入先：" & fncInt(rowH("SIIRE")).ToString & " " & fncStr(rowH("SIIRENM")), mfntPrt, Brushes.Black, rc.Left, sngY)
+            g.DrawString("店舗　：" & fncInt(rowH("TENPO")).ToString & " " & fncStr(rowH("TENPONM")).Trim &
+                         "　　仕入先：" & fncInt(rowH("SIIRE")).ToString & " " & fncStr(rowH("SIIRENM")).Trim, mfntPrt, Brushes.Black, rc.Left, sngY)
             sngY += sngH
             g.DrawString("処理日付：" & fncDate(rowH("S_DATE")) & "　伝票日付：" & fncDate(rowH("DDATE")) &
                          "　伝票番号：" & fncInt(rowH("DENP")).ToString &
-                         "　担当者：" & fncStr(rowH("TANTO")) & " " & fncStr(rowH("TANTONM")), mfntPrt, Brushes.Black, rc.Left, sngY)
+                         "　担当者：" & fncStr(rowH("TANTO")).Trim & " " & fncStr(rowH("TANTONM")).Trim, mfntPrt, Brushes.Black, rc.Left, sngY)
             sngY += sngH * 1.5F
 
             subPrintRow(g, rc, sngY, sngH, sngCol, blnRight, New String() {"JANコード", "品名", "カラー", "サイズ", "数量", "原価", "原価金額", "売価"})
@@ -578,12 +578,12 @@ Public Module modH0322MT_ACCESS
 
             For intI As Integer = intPage(0) To intPage(0) + intPage(1) - 1
                 Dim row As DataRow = mdtbPrt.Rows(intI)
-                Dim strColor As String = fncStr(row("COLONAME"))
-                Dim strSize As String = fncStr(row("SIZENAME"))
+                Dim strColor As String = fncStr(row("COLONAME")).Trim
+                Dim strSize As String = fncStr(row("SIZENAME")).Trim
                 If gblnColorNameType = False AndAlso fncInt(row("COLONO")) <> 0 Then strColor = fncGetNM_MyTable(gdtbColor, fncInt(row("COLONO")))
                 If gblnSizeNameType = False AndAlso fncInt(row("SIZENO")) <> 0 Then strSize = fncGetNM_MyTable(gdtbSIZE, fncInt(row("SIZENO")))
                 subPrintRow(g, rc, sngY, sngH, sngCol, blnRight, New String() {
-                    fncStr(row("JAN")), fncStr(row("NAME")), strColor, strSize,
+                    fncStr(row("JAN")).Trim, fncStr(row("NAME")).Trim, strColor, strSize,
                     fncDec(row("KOSU")).ToString(strQty), fncDec(row("DKINN")).ToString(strCost),
                     fncDec(row("DKEIN")).ToString("#,##0"), fncDec(row("UKIN")).ToString("#,##0")})
                 sngY += sngH
@@ -639,17 +639,17 @@ Public Module modH0322MT_ACCESS
         Return If(intDate = 0, "", intDate.ToString("0000\/00\/00"))
     End Function
 
-    Private Function fncStr(ByVal obj As Object) As String
-        Return If(IsDBNull(obj), "", obj.ToString.Trim)
-    End Function
-
-    'DB の値 (NULL は 0)
+    'DB の値 (NULL は 0 / 空文字)
     Friend Function fncInt(ByVal obj As Object) As Integer
         Return If(IsDBNull(obj), 0, CInt(obj))
     End Function
 
     Friend Function fncDec(ByVal obj As Object) As Decimal
         Return If(IsDBNull(obj), 0D, CDec(obj))
+    End Function
+
+    Friend Function fncStr(ByVal obj As Object) As String
+        Return If(IsDBNull(obj), "", obj.ToString)
     End Function
 
     ''' <summary>
