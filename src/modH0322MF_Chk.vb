@@ -39,16 +39,11 @@ Module modH0322MF_Chk
     Public Function fncCheckJAN_Tool(ByVal strJAN As String, ByVal blnNoMsg As Boolean) As Integer
         Dim strMsg As String = ""
         Dim strWork As String = If(strJAN, "").Trim()
-        Dim intSum As Integer = 0
 
         If (strWork.Length <> 8 AndAlso strWork.Length <> 13) OrElse strWork.Any(Function(c) c < "0"c OrElse "9"c < c) Then
             strMsg = "JANコードは8桁または13桁の数字で入力してください。"
         Else
-            ' チェックデジットの左隣から 3,1,3,1… の重み
-            For intI As Integer = 0 To strWork.Length - 2
-                intSum += (AscW(strWork(strWork.Length - 2 - intI)) - AscW("0"c)) * If(intI Mod 2 = 0, 3, 1)
-            Next
-            If (10 - intSum Mod 10) Mod 10 <> AscW(strWork(strWork.Length - 1)) - AscW("0"c) Then
+            If fncCheckDigit(strWork.Substring(0, strWork.Length - 1)) <> AscW(strWork(strWork.Length - 1)) - AscW("0"c) Then
                 strMsg = "JANコードのチェックデジットが正しくありません。"
             End If
         End If
@@ -56,6 +51,17 @@ Module modH0322MF_Chk
         If strMsg = "" Then Return 0
         If Not blnNoMsg Then MessageBox.Show(strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Return -1
+    End Function
+
+    ''' <summary>
+    ''' EAN のチェックデジット (数字の本体に対する 1 桁。チェックデジットの左隣から 3,1,3,1… の重み)。
+    ''' </summary>
+    Friend Function fncCheckDigit(ByVal strBody As String) As Integer
+        Dim intSum As Integer = 0
+        For intI As Integer = 0 To strBody.Length - 1
+            intSum += (AscW(strBody(strBody.Length - 1 - intI)) - AscW("0"c)) * If(intI Mod 2 = 0, 3, 1)
+        Next
+        Return (10 - intSum Mod 10) Mod 10
     End Function
 
     ''' <summary>

@@ -127,7 +127,7 @@ Public Module modH0322MT_ACCESS
             If gobjSITZ.mudtKey.intDENP < 0 OrElse gobjSITZ.mudtKey.intDENP > 999999 Then Return 0
             strCode = strHead & gobjSITZ.mudtKey.intDENP.ToString("000000") & strJAN_H
             If strCode.Length <> 12 Then Return 0
-            strCode &= fncCheckDigit(strCode)
+            strCode &= fncCheckDigit(strCode).ToString
             Return If(fncJanUsed(CLng(strCode)), 0L, CLng(strCode))
         End If
 
@@ -143,7 +143,7 @@ Public Module modH0322MT_ACCESS
             lngNo = fncNextJanNo(CLng(10 ^ intWidth) - 1)
             If lngNo <= 0 Then Return lngNo
             strCode = strHead & lngNo.ToString.PadLeft(intWidth, "0"c)
-            strCode &= fncCheckDigit(strCode)
+            strCode &= fncCheckDigit(strCode).ToString
             If Not fncJanUsed(CLng(strCode)) Then Return CLng(strCode)
         Next
         Return 0
@@ -181,15 +181,6 @@ Public Module modH0322MT_ACCESS
             gobjCommDB.psbログ出力ERR(gstrPGMID, db.mstrSQL, ex)
             Return 0
         End Try
-    End Function
-
-    'EAN-13 のチェックデジット (12 桁に対する 1 桁)
-    Private Function fncCheckDigit(ByVal strCode As String) As String
-        Dim intSum As Integer = 0
-        For intI As Integer = 0 To 11
-            intSum += CInt(strCode.Substring(intI, 1)) * If(intI Mod 2 = 0, 1, 3)
-        Next
-        Return ((10 - intSum Mod 10) Mod 10).ToString
     End Function
 
     '商品コードが SYOHN (全店舗) で使われていれば True (読めない時も True)
