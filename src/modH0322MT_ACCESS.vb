@@ -501,11 +501,7 @@ Public Module modH0322MT_ACCESS
         Try
             Using doc As New PrintDocument
                 '画面に表示しているプリンタ (無ければ通常使うプリンタ)
-                If frm IsNot Nothing Then
-                    For Each strName As String In PrinterSettings.InstalledPrinters
-                        If strName = frm.lblPrinter.Text.Trim Then doc.PrinterSettings.PrinterName = strName
-                    Next
-                End If
+                If frm IsNot Nothing Then doc.PrinterSettings.PrinterName = fncCheckPrinter(frm.lblPrinter.Text.Trim)
                 doc.DocumentName = "仕入伝票"
                 doc.PrintController = New StandardPrintController
                 AddHandler doc.PrintPage, AddressOf subPrintPage
