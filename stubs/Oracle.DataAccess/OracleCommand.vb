@@ -44,30 +44,27 @@ Namespace Oracle.DataAccess.Client
         End Sub
 
         Public Function ExecuteReader() As OracleDataReader
-            Try
-                Using cmd As MySqlCommand = fncMakeCmd(), rdr As MySqlDataReader = cmd.ExecuteReader()
-                    ' 結果は読み込んで保持する（Oracle と同じく同じ接続で他のコマンドを並行して使えるように）
-                    Return New OracleDataReader(rdr)
-                End Using
-            Catch ex As MySqlException
-                Throw New OracleException(ex.Message, ex)
-            End Try
+            ' 結果は読み込んで保持する（Oracle と同じく同じ接続で他のコマンドを並行して使えるように）
+            Return fncRun(Function(cmd)
+                              Using rdr As MySqlDataReader = cmd.ExecuteReader()
+                                  Return New OracleDataReader(rdr)
+                              End Using
+                          End Function)
         End Function
 
         Public Function ExecuteNonQuery() As Integer
-            Try
-                Using cmd As MySqlCommand = fncMakeCmd()
-                    Return cmd.ExecuteNonQuery()
-                End Using
-            Catch ex As MySqlException
-                Throw New OracleException(ex.Message, ex)
-            End Try
+            Return fncRun(Function(cmd) cmd.ExecuteNonQuery())
         End Function
 
         Public Function ExecuteScalar() As Object
+            Return fncRun(Function(cmd) cmd.ExecuteScalar())
+        End Function
+
+        ''' <summary>MySqlCommand を作って fnc を実行する。DB のエラー (MySqlException) は OracleException にする。</summary>
+        Friend Function fncRun(Of T)(ByVal fnc As Func(Of MySqlCommand, T)) As T
             Try
                 Using cmd As MySqlCommand = fncMakeCmd()
-                    Return cmd.ExecuteScalar()
+                    Return fnc(cmd)
                 End Using
             Catch ex As MySqlException
                 Throw New OracleException(ex.Message, ex)
@@ -82,7 +79,7 @@ Namespace Oracle.DataAccess.Client
         ''' MySqlCommand を作る。:NAME は @P0, @P1 … に置き換え、BindByName = True なら名前で、
         ''' False なら出現順に Parameters の値を結び付ける。接続に実行中のトランザクションがあれば付ける。
         ''' </summary>
-        Friend Function fncMakeCmd() As MySqlCommand
+        Private Function fncMakeCmd() As MySqlCommand
             Dim cnn As OracleConnection = If(Connection, If(Transaction Is Nothing, Nothing, Transaction.mcnnOra))
             If cnn Is Nothing Then Throw New InvalidOperationException("接続が設定されていません。")
 

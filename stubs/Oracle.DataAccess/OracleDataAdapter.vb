@@ -13,13 +13,11 @@ Namespace Oracle.DataAccess.Client
         End Sub
 
         Public Function Fill(ByVal dtb As DataTable) As Integer
-            Try
-                Using cmd As MySqlCommand = mcmdSelect.fncMakeCmd(), dap As New MySqlDataAdapter(cmd)
-                    Return dap.Fill(dtb)
-                End Using
-            Catch ex As MySqlException
-                Throw New OracleException(ex.Message, ex)
-            End Try
+            Return mcmdSelect.fncRun(Function(cmd)
+                                         Using dap As New MySqlDataAdapter(cmd)
+                                             Return dap.Fill(dtb)
+                                         End Using
+                                     End Function)
         End Function
 
     End Class
