@@ -7,8 +7,8 @@ Public Module Helpers
 
     Private Const C_CONNECT As String = "User Id=h0322mt;Password=h0322mt;Data Source=127.0.0.1:3306/H0322MT"
 
-    Public Function DbTable(strSQL As String, ParamArray prm() As Object) As DataTable
-        Dim dtb As New DataTable
+    '検証用の接続で、名前・値の組を結び付けた命令を fnc に渡す
+    Private Function fncDb(Of T)(strSQL As String, prm() As Object, fnc As Func(Of OracleCommand, T)) As T
         Dim cnn As New OracleConnection(C_CONNECT)
         Try
             cnn.Open()
@@ -16,12 +16,23 @@ Public Module Helpers
             For i As Integer = 0 To prm.Length - 1 Step 2
                 cmd.Parameters.Add(CStr(prm(i)), prm(i + 1))
             Next
-            Call New OracleDataAdapter(cmd).Fill(dtb)
+            Return fnc(cmd)
         Finally
             cnn.Close()
         End Try
-        Return dtb
     End Function
+
+    Public Function DbTable(strSQL As String, ParamArray prm() As Object) As DataTable
+        Return fncDb(strSQL, prm, Function(cmd)
+                                      Dim dtb As New DataTable
+                                      Call New OracleDataAdapter(cmd).Fill(dtb)
+                                      Return dtb
+                                  End Function)
+    End Function
+
+    Public Sub DbExec(strSQL As String, ParamArray prm() As Object)
+        fncDb(strSQL, prm, Function(cmd) cmd.ExecuteNonQuery())
+    End Sub
 
     Public Function DbInt(strSQL As String, ParamArray prm() As Object) As Long
         Dim dtb As DataTable = DbTable(strSQL, prm)

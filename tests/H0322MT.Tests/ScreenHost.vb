@@ -1,6 +1,5 @@
 Imports System.Reflection
 Imports System.Threading
-Imports Oracle.DataAccess.Client
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -121,26 +120,6 @@ Public Module ScreenHost
     'F キーの押下 (パネルのイベントと同じ処理)
     Public Sub PressF(ByVal frm As frmH0322MT, ByVal intKey As Integer)
         CallPrivate(frm, "CntFP_cntFkey_Down", intKey)
-    End Sub
-
-    '検証用の DB 接続で SQL を実行し、先頭列の値を返す
-    Public Function DbScalar(ByVal strSQL As String, ParamArray prm() As Object) As Object
-        Dim cnn As New OracleConnection(gobjCommDB.Xml初期設定.XmlConnectString)
-        Try
-            cnn.Open()
-            Dim cmd As New OracleCommand(strSQL, cnn)
-            cmd.BindByName = True
-            For i As Integer = 0 To prm.Length - 1 Step 2
-                cmd.Parameters.Add(CStr(prm(i)), prm(i + 1))
-            Next
-            Return cmd.ExecuteScalar()
-        Finally
-            cnn.Close()
-        End Try
-    End Function
-
-    Public Sub DbExec(ByVal strSQL As String, ParamArray prm() As Object)
-        DbScalar(strSQL, prm)
     End Sub
 
 End Module
