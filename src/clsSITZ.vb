@@ -455,13 +455,15 @@ Namespace clsSITZ
             If trn IsNot Nothing Then mcmd.Transaction = trn
         End Sub
 
-        'SQL と 名前・値の組 を命令に設定する (Nothing は空文字)
+        'SQL と 名前・値の組 を命令に設定する (Nothing は空文字。SQL に無い名前は結び付けない)
         Private Sub subSet(ByVal strSQL As String, ByVal objPrm() As Object)
             mstrSQL = strSQL
             mcmd.CommandText = strSQL
             mcmd.Parameters.Clear()
             For intI As Integer = 0 To objPrm.Length - 2 Step 2
-                mcmd.Parameters.Add(CStr(objPrm(intI)), If(objPrm(intI + 1), ""))
+                If System.Text.RegularExpressions.Regex.IsMatch(strSQL, ":" & CStr(objPrm(intI)) & "\b") Then
+                    mcmd.Parameters.Add(CStr(objPrm(intI)), If(objPrm(intI + 1), ""))
+                End If
             Next
         End Sub
 
