@@ -43,7 +43,6 @@ Public Module modH0322MT
     '税番号の種類
     Public Enum TaxNo
         No1 = 1
-        No2 = 2
         D = 3
     End Enum
 
@@ -208,6 +207,8 @@ Public Module modH0322MT
             If gobjCommDB.mcnnMate.State <> ConnectionState.Open Then
                 gobjCommDB.mcnnMate.Open()
             End If
+            'システム設定は画面の初期化 (Load) で使うので接続の直後に読む。読めない時のメッセージは Shown の subInitDB が出す
+            fncInitDB()
 
             gobjSITZ = New clsSITZ.ClsSITZ
             gobjHACY = New clsHACY.ClsHACY

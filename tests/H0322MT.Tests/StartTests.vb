@@ -25,6 +25,8 @@ Public Class StartTests
                 Assert.Equal(2, frm.cboTanto.Items.Count)
                 Assert.Equal("1", frm.txtTenpo.Text)
                 Assert.Same(frm.cboKUBUN, frm.ActiveControl)
+                '原価計はシステム設定 gblnUse = 1 なので最初から見える (白で隠さない)
+                Assert.NotEqual(Color.White, frm.lblTDkei.ForeColor)
             End Sub)
     End Sub
 
