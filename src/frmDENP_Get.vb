@@ -110,7 +110,7 @@ Namespace FrmDENP_Get
                          " max(T.NM) as TENPONM, max(S.NM) as SIIRENM," & _
                          " sum(NVL(M.KOSU, 0)) as KOSU, sum(NVL(M.KOSU, 0) * NVL(M.DKIN, 0)) as KIN" & _
                          " from HACY H" & _
-                         " inner join HACYM M on M.SEQ = H.SEQ" & _
+                         " inner join HACYM M on M.KAISYA = H.KAISYA and M.SEQ = H.SEQ" & _
                          " left join TENPO T on T.KAISYA = H.KAISYA and T.CD = H.TENPO" & _
                          " left join SIIRE S on S.KAISYA = H.KAISYA and S.CD = H.SIIRE" & _
                          strWhere & _

@@ -283,8 +283,12 @@ Public Module modH0322MT_ACCESS
                     .intSIRTAX = udtS.mintSIRTAX
                     .intTAXNO = udtS.EffectiveTaxNo1
                     .intTAXNO_D = udtS.EffectiveTaxNoD
-                    .decTAXRATE = Math.Max(GetTaxRate(TaxNo.No1, udtS, intDate), 0D)
-                    .decTAXRATE_D = Math.Max(GetTaxRate(TaxNo.D, udtS, intDate), 0D)
+                    .decTAXRATE = GetTaxRate(TaxNo.No1, udtS, intDate)
+                    .decTAXRATE_D = GetTaxRate(TaxNo.D, udtS, intDate)
+                    If .decTAXRATE < 0 OrElse .decTAXRATE_D < 0 Then
+                        gobjCommDB.psbログ出力("税マスターに該当の税コードが在りません JAN=" & udtS.mlngCD.ToString)
+                        Return -1
+                    End If
                     If .intTAXKUBN = 2 Then
                         .decTAXRATE = 0
                         .decTAXRATE_D = 0

@@ -98,38 +98,47 @@ Public Class LineTests
         End Sub)
     End Sub
 
-    'Home の検索: 商品検索、品番の JAN 一覧 (2 品)、ラベル一覧、コメント画面。選んだものが行に入る
+    'Home の検索: 商品検索 (商品を読むのと同じ店舗: 店舗固定なので店舗 0 の商品だけ)、品番の JAN 一覧 (2 品)、
+    'ラベル一覧、コメント画面。選んだものが行に入る
     <Fact>
     Public Sub HomeLookups_PickLandsInCell()
-        RunScreen(Sub(frm)
-            StartSlip(frm, "1", "990105")
-            DriveDialogs(Function(f) PickRow(f, "CD", 4901234500037L),
-                         Function(f) PickRow(f, "JAN", 4901234500020L),
-                         Function(f)
-                             Dim lst As ListBox = FindAll(Of ListBox)(f).First()
-                             lst.SelectedIndex = lst.Items.Cast(Of Object).ToList().FindIndex(Function(o) o.ToString.Trim.StartsWith("02"))
-                             ClickButton(f, "選択")
-                             Return True
-                         End Function,
-                         Function(f)
-                             CType(f, frmCM).txtCM1.Text = "2"
-                             ClickButton(f, "確定")
-                             Return True
-                         End Function)
-            HomeInCell(frm, 0, "JAN", "")
-            Assert.Equal(4901234500037L, gudtMeisai(1).lngJAN)
-            Assert.Equal("ポロシャツ ブルー L", frm.mrsMeisai(0, "JAN_NM").Value)
-            Assert.True(EnterCell(frm, 0, "KOSU", "1"))
-            Assert.True(EnterCell(frm, 1, "MAKER", "11"))
-            HomeInCell(frm, 1, "HINBAN", "TS-100")
-            Assert.Equal(4901234500020L, gudtMeisai(2).lngJAN)
-            HomeInCell(frm, 1, "TAG", "")
-            Assert.Equal(2, gudtMeisai(2).intLABELNO)
-            frm.mrsMeisai.CurrentCellPosition = New GrapeCity.Win.MultiRow.CellPosition(1, "CM")
-            CallPrivate(frm.mrsMeisai, "OnKeyPress", New KeyPressEventArgs(" "c))
-            Assert.Equal("2:CM1:新商品", gudtMeisai(2).intCM1 & ":" & frm.mrsMeisai(1, "CM").ToolTipText)
-            Assert.DoesNotContain(Seen, Function(s) s.StartsWith("dialog:"))
-        End Sub)
+        Using New GuardSlips
+            DbExec("INSERT INTO SYOHN (KAISYA, TENPO, CD, NM) VALUES (1, 1, 4901234500105, '店舗 1 の商品')")
+            Dim blnStore1 As Boolean = True
+            RunScreen(Sub(frm)
+                StartSlip(frm, "1", "990105")
+                DriveDialogs(Function(f)
+                                 blnStore1 = CType(FindAll(Of DataGridView)(f).First().DataSource, DataTable).Select("CD = 4901234500105").Length > 0
+                                 Return PickRow(f, "CD", 4901234500037L)
+                             End Function,
+                             Function(f) PickRow(f, "JAN", 4901234500020L),
+                             Function(f)
+                                 Dim lst As ListBox = FindAll(Of ListBox)(f).First()
+                                 lst.SelectedIndex = lst.Items.Cast(Of Object).ToList().FindIndex(Function(o) o.ToString.Trim.StartsWith("02"))
+                                 ClickButton(f, "選択")
+                                 Return True
+                             End Function,
+                             Function(f)
+                                 CType(f, frmCM).txtCM1.Text = "2"
+                                 ClickButton(f, "確定")
+                                 Return True
+                             End Function)
+                HomeInCell(frm, 0, "JAN", "")
+                Assert.Equal(4901234500037L, gudtMeisai(1).lngJAN)
+                Assert.Equal("ポロシャツ ブルー L", frm.mrsMeisai(0, "JAN_NM").Value)
+                Assert.True(EnterCell(frm, 0, "KOSU", "1"))
+                Assert.True(EnterCell(frm, 1, "MAKER", "11"))
+                HomeInCell(frm, 1, "HINBAN", "TS-100")
+                Assert.Equal(4901234500020L, gudtMeisai(2).lngJAN)
+                HomeInCell(frm, 1, "TAG", "")
+                Assert.Equal(2, gudtMeisai(2).intLABELNO)
+                frm.mrsMeisai.CurrentCellPosition = New GrapeCity.Win.MultiRow.CellPosition(1, "CM")
+                CallPrivate(frm.mrsMeisai, "OnKeyPress", New KeyPressEventArgs(" "c))
+                Assert.Equal("2:CM1:新商品", gudtMeisai(2).intCM1 & ":" & frm.mrsMeisai(1, "CM").ToolTipText)
+                Assert.DoesNotContain(Seen, Function(s) s.StartsWith("dialog:"))
+            End Sub)
+            Assert.False(blnStore1)
+        End Using
     End Sub
 
 End Class

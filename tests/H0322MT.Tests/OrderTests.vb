@@ -2,7 +2,7 @@
 Public Class OrderTests
 
     '無い番号は断る。F11 で未入荷の発注を選ぶと見出しと残数の行 (タグも) が入り、F12 で入荷数・完了日が付き、
-    'Enter でもう一度読むと残りだけ (入荷済の行は取消で選べない)
+    'Enter でもう一度読むと残りだけ (入荷済の行は取消で選べない)。検索の数量は自社の行だけ (他社の同じ SEQ の行は数えない)
     <Fact>
     Public Sub LoadOrder_RegisterBooksReceipt()
         Using New GuardSlips
@@ -11,8 +11,16 @@ Public Class OrderTests
                 Assert.Contains(Seen, Function(s) s.Contains("この発注伝票はありません"))
                 Assert.Equal(0, frm.mrsMeisai.RowCount)
 
-                DriveDialogs(Function(f) PickRow(f, "DENP", 500))
+                DbExec("INSERT INTO HACYM (KAISYA, SEQ, GYO, KOSU, DKIN) VALUES (2, 1, 1, 5, 100)")
+                Dim strKosu As String = ""
+                DriveDialogs(Function(f)
+                                 For Each drv As DataRowView In CType(FindAll(Of DataGridView)(f).First().DataSource, DataTable).DefaultView
+                                     If CInt(drv("DENP")) = 500 Then strKosu = CDec(drv("KOSU")).ToString("0")
+                                 Next
+                                 Return PickRow(f, "DENP", 500)
+                             End Function)
                 PressF(frm, 11)
+                Assert.Equal("28", strKosu)
                 Assert.Equal("500:1:東京商事", frm.txtH_Denp.Text & ":" & frm.txtSiire.Text & ":" & frm.lblSiireNM.Text)
                 Assert.Equal(4, frm.mrsMeisai.RowCount)
                 Assert.Equal("10 4 12", String.Join(" ", Enumerable.Range(1, 3).Select(Function(i) gudtMeisai(i).decKOSU.ToString("0"))))
