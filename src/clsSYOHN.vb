@@ -91,8 +91,6 @@ Namespace clsSYOHN
                         .mintKIKAKCD5 = fncInt(dr("KIKAKCD5"))
                         .mintKIKAKCD6 = fncInt(dr("KIKAKCD6"))
                         .mintDELDATE = fncInt(dr("DELDATE"))
-                        .EffectiveSirTax = .mintSIRTAX
-                        .EffectiveUriTax = .mintURITAX
                         .EffectiveTaxNo1 = fncInt(dr("TAXNO1"))
                         .EffectiveTaxNo2 = fncInt(dr("TAXNO2"))
                         .EffectiveTaxNoD = fncInt(dr("TAXNOD"))

@@ -17,7 +17,7 @@ Public Class frmCM
     Private mtxt入力先 As TextBox
 
     Public Sub New(ByVal dtbCM As DataTable)
-        mdtbCM = If(dtbCM, New DataTable)
+        mdtbCM = dtbCM
         mtxt入力先 = txtCM1
 
         sub画面設定(Me, "タグコメント", True)
@@ -78,14 +78,6 @@ Public Class frmCM
     End Sub
 
     Private Sub sub確定()
-        For Each txt As TextBox In New TextBox() {txtCM1, txtCM2}
-            If fnc名称(txt.Text) = "未登録" Then
-                MessageBox.Show("このコメントコードは登録にありません。", "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                txt.Focus()
-                txt.SelectAll()
-                Exit Sub
-            End If
-        Next
         sub閉じる(DialogResult.Yes)
     End Sub
 

@@ -27,11 +27,9 @@ Public Class frmLabelList
         If Not Me.Visible Then Exit Sub
         gintOutLabel = 0
         lstLabel.Items.Clear()
-        If glstLayOut IsNot Nothing Then
-            For Each strName As String In glstLayOut
-                lstLabel.Items.Add(strName)
-            Next
-        End If
+        For Each strName As String In glstLayOut
+            lstLabel.Items.Add(strName)
+        Next
         If lstLabel.Items.Count > 0 Then lstLabel.SelectedIndex = 0
         Me.ActiveControl = lstLabel
     End Sub

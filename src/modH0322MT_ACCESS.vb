@@ -94,8 +94,6 @@ Public Module modH0322MT_ACCESS
         Dim strSQL As String
         Dim lngCD As Long = 0
 
-        If gintJan2Type <= 0 Then Return 0
-
         strSQL = "SELECT CD FROM SYOHN WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND DELDATE = 0" &
                  " AND MAKER = :MAKER AND HINBAN = :HINBAN" &
                  If(gblnColorNameType, " AND COLOR = :COLOR", " AND COLONO = :COLONO") &
@@ -408,7 +406,7 @@ Public Module modH0322MT_ACCESS
 
 #Region " 税 "
     ''' <summary>
-    ''' 商品の有効税コード (No1 = 売上、No2、D = 仕入) の intDate 時点の税率 (パーセント)。税コードが無い時 -1。
+    ''' 商品の有効税コード (No1 = 売上、D = 仕入) の intDate 時点の税率 (パーセント)。税コードが無い時 -1。
     ''' </summary>
     Public Function GetTaxRate(ByVal enmTaxNo As TaxNo, ByVal udtSYOHN As clsSYOHN.mclsSYOHN.Data, ByVal intDate As Integer) As Decimal
         Dim intTaxNo As Integer
@@ -416,7 +414,6 @@ Public Module modH0322MT_ACCESS
 
         Select Case enmTaxNo
             Case TaxNo.No1 : intTaxNo = udtSYOHN.EffectiveTaxNo1
-            Case TaxNo.No2 : intTaxNo = udtSYOHN.EffectiveTaxNo2
             Case Else : intTaxNo = udtSYOHN.EffectiveTaxNoD
         End Select
 
@@ -505,7 +502,7 @@ Public Module modH0322MT_ACCESS
         Try
             Using doc As New PrintDocument
                 '画面に表示しているプリンタ (無ければ通常使うプリンタ)
-                If frm IsNot Nothing Then doc.PrinterSettings.PrinterName = fncCheckPrinter(frm.lblPrinter.Text.Trim)
+                doc.PrinterSettings.PrinterName = fncCheckPrinter(frm.lblPrinter.Text.Trim)
                 doc.DocumentName = "仕入伝票"
                 doc.PrintController = New StandardPrintController
                 AddHandler doc.PrintPage, AddressOf subPrintPage
@@ -650,7 +647,7 @@ Public Module modH0322MT_ACCESS
         Dim strSQL As String = "UPDATE SITZ SET DENPR = 0 WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND DENPR = 1"
         Dim frm As frmH0322MT = TryCast(objFP.FindForm(), frmH0322MT)
 
-        If frm IsNot Nothing Then mintPrtTenpo = fncCheck_CInt(frm.txtTenpo.Text)
+        mintPrtTenpo = fncCheck_CInt(frm.txtTenpo.Text)
         Try
             Call New clsSITZ.ClsDBCmd().fncExec(strSQL, "KAISYA", gintIni会社, "TENPO", mintPrtTenpo)
             Return True

@@ -14,7 +14,6 @@ if ! mysqladmin ping --silent >/dev/null 2>&1; then
   for i in $(seq 60); do mysqladmin ping --silent >/dev/null 2>&1 && break; sleep 1; done
 fi
 mysql <<'SQL'
-SET GLOBAL sql_mode = CONCAT_WS(',', @@GLOBAL.sql_mode, 'PIPES_AS_CONCAT');
 DROP DATABASE IF EXISTS H0322MT;
 CREATE DATABASE H0322MT CHARACTER SET utf8mb4;
 CREATE USER IF NOT EXISTS 'h0322mt'@'127.0.0.1' IDENTIFIED BY 'h0322mt';

@@ -47,7 +47,7 @@ Namespace GrapeCity.Win.MultiRow
     Public Class ShortcutKeyManager
         Friend ReadOnly mdicKeys As New Dictionary(Of Keys, IAction)
 
-        Public Sub New()
+        Friend Sub New()
             mdicKeys(Keys.Tab) = SelectionActions.MoveToNextCell
             mdicKeys(Keys.Tab Or Keys.Shift) = SelectionActions.MoveToPreviousCell
             mdicKeys(Keys.Up) = SelectionActions.MoveToPreviousRow

@@ -60,15 +60,10 @@ Namespace GrapeCity.Win.MultiRow
             End Set
         End Property
 
-        Public Property Style As CellStyle
+        Public ReadOnly Property Style As CellStyle
             Get
                 Return mobjStyle
             End Get
-            Set(value As CellStyle)
-                mobjStyle = value
-                mobjStyle.mobjOwner = Me
-                subRepaint()
-            End Set
         End Property
 
         Friend ReadOnly Property Grid As GcMultiRow

@@ -16,7 +16,7 @@ Namespace GrapeCity.Win.MultiRow
 
         Private mblnNoUpdate As Boolean
 
-        Public Sub New()
+        Friend Sub New()
             InterceptArrowKeys = False              ' ↑↓ は行の移動に使う
             BorderStyle = BorderStyle.None
             TabStop = False

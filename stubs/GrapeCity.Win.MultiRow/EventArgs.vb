@@ -1,5 +1,5 @@
 ' 代用品: GrapeCity MultiRow (GrapeCity.Win.MultiRow.dll) のイベント引数
-'   CellEventArgs, CellCancelEventArgs, CellValidatingEventArgs, EditingControlShowingEventArgs.
+'   CellEventArgs, CellValidatingEventArgs, EditingControlShowingEventArgs.
 ' 製品のコードではない。frmH0322MT が使う範囲だけを自作したもの。
 
 Namespace GrapeCity.Win.MultiRow
@@ -17,13 +17,9 @@ Namespace GrapeCity.Win.MultiRow
         Public ReadOnly Property CellName As String
     End Class
 
-    Public Class CellCancelEventArgs
-        Inherits System.ComponentModel.CancelEventArgs
-    End Class
-
     ''' <summary>CellValidating: FormattedValue = 編集中の文字 (編集していなければ値の文字)。Cancel = セルに留まり編集を続ける</summary>
     Public Class CellValidatingEventArgs
-        Inherits CellCancelEventArgs
+        Inherits System.ComponentModel.CancelEventArgs
 
         Friend Sub New(objValue As Object)
             FormattedValue = objValue

@@ -66,9 +66,9 @@ Namespace GrapeCity.Win.MultiRow
         Public Property AllowUserToResize As Boolean
         Public Property AllowUserToZoom As Boolean
         Public Property EditMode As EditMode = EditMode.EditOnKeystrokeOrShortcutKey
-        Public Property ShortcutKeyManager As ShortcutKeyManager
+        Public ReadOnly Property ShortcutKeyManager As ShortcutKeyManager
         ''' <summary>奇数行 (1, 3, …) の既定スタイル</summary>
-        Public Property AlternatingRowsDefaultCellStyle As CellStyle
+        Public ReadOnly Property AlternatingRowsDefaultCellStyle As CellStyle
 
         Public Property [ReadOnly] As Boolean
             Get

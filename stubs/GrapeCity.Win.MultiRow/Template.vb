@@ -23,7 +23,7 @@ Namespace GrapeCity.Win.MultiRow
         Friend mintIndex As Integer = -1
         Friend mobjGrid As GcMultiRow
 
-        Public Sub New()
+        Friend Sub New()
             mobjCells = New CellCollection(Me)
         End Sub
 

@@ -60,15 +60,11 @@ Namespace Oracle.DataAccess.Client
             Return fncRun(Function(cmd) cmd.ExecuteScalar())
         End Function
 
-        ''' <summary>MySqlCommand を作って fnc を実行する。DB のエラー (MySqlException) は OracleException にする。</summary>
+        ''' <summary>MySqlCommand を作って fnc を実行する。</summary>
         Friend Function fncRun(Of T)(ByVal fnc As Func(Of MySqlCommand, T)) As T
-            Try
-                Using cmd As MySqlCommand = fncMakeCmd()
-                    Return fnc(cmd)
-                End Using
-            Catch ex As MySqlException
-                Throw New OracleException(ex.Message, ex)
-            End Try
+            Using cmd As MySqlCommand = fncMakeCmd()
+                Return fnc(cmd)
+            End Using
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -76,8 +72,8 @@ Namespace Oracle.DataAccess.Client
         End Sub
 
         ''' <summary>
-        ''' MySqlCommand を作る。:NAME は @P0, @P1 … に置き換え、BindByName = True なら名前で、
-        ''' False なら出現順に Parameters の値を結び付ける。接続に実行中のトランザクションがあれば付ける。
+        ''' MySqlCommand を作る。:NAME は @P0, @P1 … に置き換え、Parameters の値を名前で結び付ける。
+        ''' 接続に実行中のトランザクションがあれば付ける。
         ''' </summary>
         Private Function fncMakeCmd() As MySqlCommand
             Dim cnn As OracleConnection = If(Connection, If(Transaction Is Nothing, Nothing, Transaction.mcnnOra))
@@ -91,7 +87,6 @@ Namespace Oracle.DataAccess.Client
             Dim dicName As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             Dim chrQuote As Char = Nothing
             Dim intPos As Integer = 0
-            Dim intBind As Integer = 0
             Dim intEnd As Integer
             Dim strName As String, strMy As String = ""
             Dim objPrm As OracleParameter
@@ -108,19 +103,12 @@ Namespace Oracle.DataAccess.Client
                         intEnd += 1
                     Loop
                     strName = strSQL.Substring(intPos + 1, intEnd - intPos - 1)
-                    If BindByName Then
-                        If Not dicName.TryGetValue(strName, strMy) Then
-                            objPrm = Parameters.mlstParam.Find(Function(p) String.Equals(p.mstrName, strName, StringComparison.OrdinalIgnoreCase))
-                            If objPrm Is Nothing Then Throw New OracleException("ORA-01008: not all variables bound (:" & strName & ")")
-                            strMy = "@P" & dicName.Count.ToString
-                            dicName.Add(strName, strMy)
-                            cmd.Parameters.AddWithValue(strMy, objPrm.mobjValue)
-                        End If
-                    Else
-                        If intBind >= Parameters.mlstParam.Count Then Throw New OracleException("ORA-01008: not all variables bound (:" & strName & ")")
-                        strMy = "@P" & intBind.ToString
-                        cmd.Parameters.AddWithValue(strMy, Parameters.mlstParam(intBind).mobjValue)
-                        intBind += 1
+                    If Not dicName.TryGetValue(strName, strMy) Then
+                        objPrm = Parameters.mlstParam.Find(Function(p) String.Equals(p.mstrName, strName, StringComparison.OrdinalIgnoreCase))
+                        If objPrm Is Nothing Then Throw New InvalidOperationException("ORA-01008: not all variables bound (:" & strName & ")")
+                        strMy = "@P" & dicName.Count.ToString
+                        dicName.Add(strName, strMy)
+                        cmd.Parameters.AddWithValue(strMy, objPrm.mobjValue)
                     End If
                     sbSQL.Append(strMy)
                     intPos = intEnd

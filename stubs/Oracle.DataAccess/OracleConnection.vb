@@ -6,26 +6,12 @@ Namespace Oracle.DataAccess.Client
 
     Public Class OracleConnection
 
-        Private mstrConnectionString As String = ""
         Friend ReadOnly mcnnMy As New MySqlConnection
         Friend mtrnCurrent As OracleTransaction     '実行中のトランザクション（コマンドに自動で付ける）
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(ByVal strConnect As String)
-            ConnectionString = strConnect
+            mcnnMy.ConnectionString = fncConvConnect(If(strConnect, ""))
         End Sub
-
-        Public Property ConnectionString As String
-            Get
-                Return mstrConnectionString
-            End Get
-            Set(ByVal value As String)
-                mstrConnectionString = If(value, "")
-                mcnnMy.ConnectionString = fncConvConnect(mstrConnectionString)
-            End Set
-        End Property
 
         Public ReadOnly Property State As ConnectionState
             Get
@@ -34,11 +20,7 @@ Namespace Oracle.DataAccess.Client
         End Property
 
         Public Sub Open()
-            Try
-                mcnnMy.Open()
-            Catch ex As MySqlException
-                Throw New OracleException(ex.Message, ex)
-            End Try
+            mcnnMy.Open()
         End Sub
 
         Public Sub Close()
@@ -47,11 +29,7 @@ Namespace Oracle.DataAccess.Client
         End Sub
 
         Public Function BeginTransaction() As OracleTransaction
-            Try
-                mtrnCurrent = New OracleTransaction(Me, mcnnMy.BeginTransaction())
-            Catch ex As MySqlException
-                Throw New OracleException(ex.Message, ex)
-            End Try
+            mtrnCurrent = New OracleTransaction(Me, mcnnMy.BeginTransaction())
             Return mtrnCurrent
         End Function
 
@@ -67,9 +45,9 @@ Namespace Oracle.DataAccess.Client
                 strKey = strItem.Substring(0, intPos).Trim.Replace(" ", "").ToUpperInvariant
                 strVal = strItem.Substring(intPos + 1).Trim
                 Select Case strKey
-                    Case "USERID", "UID", "USER"
+                    Case "USERID"
                         objCsb.UserID = strVal
-                    Case "PASSWORD", "PWD"
+                    Case "PASSWORD"
                         objCsb.Password = strVal
                     Case "DATASOURCE"
                         ' host[:port][/database]
@@ -85,8 +63,6 @@ Namespace Oracle.DataAccess.Client
                             strSrc = strSrc.Substring(0, intPos)
                         End If
                         objCsb.Server = strSrc
-                    Case "POOLING"
-                        objCsb.Pooling = (strVal.ToLowerInvariant = "true")
                 End Select
             Next
             objCsb.CharacterSet = "utf8mb4"

@@ -5,7 +5,6 @@ Imports MySqlConnector
 Namespace Oracle.DataAccess.Client
 
     Public Class OracleDataReader
-        Implements IDisposable
 
         Private ReadOnly mdicOrdinal As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
         Private ReadOnly mlstRows As New List(Of Object())
@@ -33,22 +32,10 @@ Namespace Oracle.DataAccess.Client
             Get
                 Dim intCol As Integer
                 If Not mdicOrdinal.TryGetValue(name, intCol) Then Throw New IndexOutOfRangeException(name)
-                Return Item(intCol)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal i As Integer) As Object
-            Get
                 If mblnClosed OrElse mintRow < 0 OrElse mintRow >= mlstRows.Count Then
                     Throw New InvalidOperationException("現在の行がありません。")
                 End If
-                Return mlstRows(mintRow)(i)
-            End Get
-        End Property
-
-        Public ReadOnly Property HasRows As Boolean
-            Get
-                Return mlstRows.Count > 0
+                Return mlstRows(mintRow)(intCol)
             End Get
         End Property
 
@@ -61,10 +48,6 @@ Namespace Oracle.DataAccess.Client
         Public Sub Close()
             mblnClosed = True
             mlstRows.Clear()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
         End Sub
 
     End Class

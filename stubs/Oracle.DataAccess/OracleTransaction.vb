@@ -17,8 +17,6 @@ Namespace Oracle.DataAccess.Client
         Public Sub Commit()
             Try
                 mtrnMy.Commit()
-            Catch ex As MySqlException
-                Throw New OracleException(ex.Message, ex)
             Finally
                 subEnd()
             End Try
@@ -27,8 +25,6 @@ Namespace Oracle.DataAccess.Client
         Public Sub Rollback()
             Try
                 mtrnMy.Rollback()
-            Catch ex As MySqlException
-                Throw New OracleException(ex.Message, ex)
             Finally
                 subEnd()
             End Try
