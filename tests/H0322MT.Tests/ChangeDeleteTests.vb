@@ -8,14 +8,14 @@ Public Class ChangeDeleteTests
     <Fact>
     Public Sub F7_ChangeQuantityAddAndDeleteLines()
         Using g As New GuardSlips, k As New KeepSettings
+            '担当者 2 (パスワード 1234) で起動し、変更にパスワードを求める設定
+            SetCommonSetting("Xml担当者", "2")
+            SetCommonSetting("Xml変更Pass", "1")
             RunScreen(Sub(frm)
                 RegisterSlip(frm, "990401", False, "4901234500013", "2", "4901234500051", "1")
                 Dim intSEQ As Integer = CInt(DbInt("SELECT SEQ FROM SITZ WHERE KAISYA = 1 AND DENP = 990401"))
                 DbExec("UPDATE TAGTR SET HDATE = 20261201 WHERE KAISYA = 1 AND DENPNO = 36 AND SEQ = :SEQ AND GYO = 1", "SEQ", intSEQ)
 
-                frm.CntHP.mcntHP_NAME(8) = "2"
-                CallPrivate(frm, "subTANTO_Get", False)
-                gintIni伝票変更Pass = 1
                 DriveDialogs(Function(f) TypePassword(f, "1111"), Function(f) TypePassword(f, "1234"))
                 PressF(frm, 7)
                 Assert.Equal(処理Mode.新規, genmMode)

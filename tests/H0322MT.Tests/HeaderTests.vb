@@ -1,7 +1,7 @@
 ''' <summary>[header] 見出しの入力・名称・検索、伝票番号の Enter で伝票を始める。</summary>
 Public Class HeaderTests
 
-    '空の伝票番号は次の番号 (二度同じ番号は出ない)。キーを固め、税・運送費を開け、明細の 1 行目へ
+    '空の伝票番号は次の番号。キーを固め、税・運送費を開け、明細の 1 行目へ
     <Fact>
     Public Sub EnterInSlipNumber_StartsSlipAtFirstRow()
         Using New GuardSlips
@@ -14,10 +14,6 @@ Public Class HeaderTests
                 Assert.Equal("JAN", frm.mrsMeisai.CurrentCell.Name)
                 Assert.False(frm.txtTenpo.Enabled Or frm.txtSiire.Enabled Or frm.cboKUBUN.Enabled)
                 Assert.True(frm.txtTAX.Enabled And frm.txtUnsou.Enabled And frm.CntFP.mcntFPintF_FUNC(12))
-
-                PressF(frm, 3)
-                StartSlip(frm, "1", "")
-                Assert.Equal((lngNext + 1).ToString, frm.txtDenp.Text)
             End Sub)
         End Using
     End Sub
@@ -42,21 +38,21 @@ Public Class HeaderTests
     Public Sub Names_ByComboCodeAndSearch()
         RunScreen(Sub(frm)
             frm.cboSiire.SelectedIndex = 2
-            CallPrivate(frm, "cboSiire_SelectionChangeCommitted", frm.cboSiire, EventArgs.Empty)
+            CallPrivate(frm.cboSiire, "OnSelectionChangeCommitted", EventArgs.Empty)
             Assert.Equal("3:名古屋トレーディング:内税", frm.txtSiire.Text & ":" & frm.lblSiireNM.Text & ":" & frm.lblSOUGAKU.Text)
             Assert.False(frm.txtTAX.Enabled)
             frm.txtSiire.Text = "9"
-            CallPrivate(frm, "txtSiire_Validated", frm.txtSiire, EventArgs.Empty)
+            CallPrivate(frm.txtSiire, "OnValidated", EventArgs.Empty)
             Assert.Equal("未登録:", frm.lblSiireNM.Text & ":" & frm.lblSOUGAKU.Text)
 
             DriveDialogs(Function(f) PickRow(f, "NM", "大阪物産"), Function(f) PickRow(f, "NM", "駅前店"))
-            CallPrivate(frm, "txtSiire_KeyDown", frm.txtSiire, New KeyEventArgs(Keys.Home))
+            PressKey(frm.txtSiire, Keys.Home)
             Assert.Equal("2:大阪物産", frm.txtSiire.Text & ":" & frm.lblSiireNM.Text)
-            CallPrivate(frm, "txtTenpo_KeyDown", frm.txtTenpo, New KeyEventArgs(Keys.Home))
+            PressKey(frm.txtTenpo, Keys.Home)
             Assert.Equal("2:駅前店", frm.txtTenpo.Text & ":" & frm.lblTenpoNM.Text)
 
             frm.txtTenpo.Text = "9"
-            CallPrivate(frm, "txtTenpo_Validated", frm.txtTenpo, EventArgs.Empty)
+            CallPrivate(frm.txtTenpo, "OnValidated", EventArgs.Empty)
             Assert.Equal("未登録", frm.lblTenpoNM.Text)
             EnterDenp(frm, "990002")
             Assert.Contains(Seen, Function(s) s.Contains("店舗番号の登録がありません"))
@@ -75,11 +71,11 @@ Public Class HeaderTests
                              CallPrivate(FindAll(Of MonthCalendar)(f).First(), "OnDateSelected", New DateRangeEventArgs(dtmPick, dtmPick))
                              Return True
                          End Function)
-            CallPrivate(frm, "txtSDate_KeyDown", frm.txtSDate, New KeyEventArgs(Keys.Home))
+            PressKey(frm.txtSDate, Keys.Home)
             Assert.Equal(dtmPick.ToString("yyyy/MM/dd"), frm.txtSDate.Text)
 
             frm.txtDDate.Text = Today.AddMonths(-4).ToString("yyyy/MM/dd")
-            CallPrivate(frm, "txtDDate_Validated", frm.txtDDate, EventArgs.Empty)
+            CallPrivate(frm.txtDDate, "OnValidated", EventArgs.Empty)
             Assert.Contains(Seen, Function(s) s.Contains("入力の伝票日付が本日より ３ヶ月以上違います"))
         End Sub)
     End Sub

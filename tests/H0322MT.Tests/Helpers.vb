@@ -5,7 +5,23 @@ Imports Oracle.DataAccess.Client
 ''' <summary>テスト用の補助: DB の確認と控え、伝票の開始、明細セルの入力、ダイアログの操作。</summary>
 Public Module Helpers
 
-    Private Const C_CONNECT As String = "User Id=h0322mt;Password=h0322mt;Data Source=127.0.0.1:3306/H0322MT"
+    '接続文字列は製品の共通設定 (出力フォルダの INI\共通設定.xml) から読む
+    Private ReadOnly C_CONNECT As String = CommonSettings(AppDomain.CurrentDomain.BaseDirectory).DocumentElement("XmlConnectString").InnerText
+
+    Private Function CommonSettings(strDir As String) As Xml.XmlDocument
+        Dim xd As New Xml.XmlDocument
+        xd.Load(Path.Combine(strDir, "INI", "共通設定.xml"))
+        Return xd
+    End Function
+
+    '画面が読む共通設定の項目を書き換える (次の起動が読む。KeepSettings の中で使う)
+    Public Sub SetCommonSetting(strItem As String, strValue As String)
+        Dim strDir As String = Path.GetDirectoryName(GetType(clsCommDB.mclsCommDB).Assembly.Location)
+        Dim xd As Xml.XmlDocument = CommonSettings(strDir)
+        xd.DocumentElement(strItem).InnerText = strValue
+        xd.Save(Path.Combine(strDir, "INI", "共通設定.xml"))
+        gobjCommDB = Nothing
+    End Sub
 
     '検証用の接続で、名前・値の組を結び付けた命令を fnc に渡す
     Private Function fncDb(Of T)(strSQL As String, prm() As Object, fnc As Func(Of OracleCommand, T)) As T
@@ -103,18 +119,23 @@ Public Module Helpers
     '仕入先を入れて離れ、伝票番号で Enter
     Public Sub StartSlip(frm As frmH0322MT, strSiire As String, strDenp As String)
         frm.txtSiire.Text = strSiire
-        CallPrivate(frm, "txtSiire_Validated", frm.txtSiire, EventArgs.Empty)
+        CallPrivate(frm.txtSiire, "OnValidated", EventArgs.Empty)
         EnterDenp(frm, strDenp)
     End Sub
 
     Public Sub EnterDenp(frm As frmH0322MT, strDenp As String)
         frm.txtDenp.Text = strDenp
-        CallPrivate(frm, "txtDenp_KeyDown", frm.txtDenp, New KeyEventArgs(Keys.Enter))
+        PressKey(frm.txtDenp, Keys.Enter)
     End Sub
 
     Public Sub EnterOrder(frm As frmH0322MT, strDenp As String)
         frm.txtH_Denp.Text = strDenp
-        CallPrivate(frm, "txtH_Denp_KeyDown", frm.txtH_Denp, New KeyEventArgs(Keys.Enter))
+        PressKey(frm.txtH_Denp, Keys.Enter)
+    End Sub
+
+    '入力ボックスのキー (ボックス自身の OnKeyDown から画面の KeyDown へ)
+    Public Sub PressKey(ctl As Control, key As Keys)
+        CallPrivate(ctl, "OnKeyDown", New KeyEventArgs(key))
     End Sub
 
     'グリッドのキー (ProcessCmdKey: F2 編集開始、Enter 次のセル、Esc 編集取消)

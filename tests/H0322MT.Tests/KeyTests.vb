@@ -32,28 +32,31 @@ Public Class KeyTests
                                  ClickButton(f, "更新")
                                  Return True
                              End Function)
-                PressF(frm, 17)
+                '画面は F17 を使えるようにしない (sub画面初期化・sub処理区分Fkey設定) ので、このキーだけ処理を直接呼ぶ
+                CallPrivate(frm, "CntFP_cntFkey_Down", 17)
                 Assert.Equal("テスト用ガイド", gudt項目(11).strMemo1)
                 Assert.Contains("テスト用ガイド", File.ReadAllText(Path.Combine(Application.StartupPath, "INI", "H0322MT_仕入入力.xml")))
-                CallPrivate(frm, "HeddaControl_GotFocus", frm.txtDenp, EventArgs.Empty)
+                CallPrivate(frm.txtDenp, "OnGotFocus", EventArgs.Empty)
                 Assert.Equal("テスト用ガイド", frm.CntFP.mcntFPstrMsg)
             End Sub)
         End Using
     End Sub
 
-    'F6 は新規モードに戻り明細を残す、F3 は伝票を空にする
+    'F3 は伝票を空にしてキーを開ける。F6 は (伝票を読む前の) 変更モードから新規モードに戻る
     <Fact>
-    Public Sub F6KeepsLines_F3ClearsSlip()
+    Public Sub F3ClearsSlip_F6BackToNewMode()
         RunScreen(Sub(frm)
             StartSlip(frm, "1", "990601")
             EnterLine(frm, 0, "4901234500013", "2")
-            PressF(frm, 7)
-            PressF(frm, 6)
-            Assert.Equal(処理Mode.新規, genmMode)
-            Assert.Equal("新規::2:2,000", frm.lbl処理区分.Text & ":" & frm.txtDenp.Text & ":" & frm.mrsMeisai.RowCount & ":" & frm.lblTDkei.Text)
             PressF(frm, 3)
             Assert.Equal("0:0", frm.mrsMeisai.RowCount & ":" & frm.lblTDkei.Text)
             Assert.True(frm.txtSiire.Enabled And frm.txtTenpo.Enabled)
+            PressF(frm, 7)
+            Assert.Equal(処理Mode.変更, genmMode)
+            frm.txtDenp.Text = "990601"
+            PressF(frm, 6)
+            Assert.Equal(処理Mode.新規, genmMode)
+            Assert.Equal("新規:", frm.lbl処理区分.Text & ":" & frm.txtDenp.Text)
         End Sub)
     End Sub
 

@@ -18,7 +18,7 @@ Public Class PrintTests
         Return False
     End Function
 
-    '新規の F9 は印刷待ちの 2 枚を印刷して印刷済にし、2 回目は対象なし。変更モードは画面の伝票を印刷 (印刷待ちは残る)。
+    '新規の F9 は印刷待ちの 2 枚を印刷して印刷済にし、2 回目は対象なし。変更モードは画面の伝票を印刷 (新しい印刷待ちは残る)。
     'Shift+F3 は確認のあと印刷待ちを外す
     <Fact>
     Public Sub F9_PrintsPendingSlips_ShiftF3ClearsFlags()
@@ -37,7 +37,7 @@ Public Class PrintTests
                 PressF(frm, 9)
                 Assert.Contains(Seen, Function(s) s.Contains("印刷対象の伝票がありません"))
 
-                DbExec("UPDATE SITZ SET DENPR = 1 WHERE KAISYA = 1 AND DENP = 990503")
+                RegisterSlip(frm, "990504", True, "4901234500044", "1")
                 PressF(frm, 7)
                 EnterDenp(frm, "990501")
                 intPdf = PdfCount()

@@ -117,9 +117,10 @@ Public Module ScreenHost
         Return obj.GetType().GetField(strName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(obj)
     End Function
 
-    'F キーの押下 (パネルのイベントと同じ処理)
+    'F キーの押下 (フォームの KeyDown と同じくパネルの振り分けを通す。使えないキーは何もしない)
     Public Sub PressF(ByVal frm As frmH0322MT, ByVal intKey As Integer)
-        CallPrivate(frm, "CntFP_cntFkey_Down", intKey)
+        frm.CntFP.cntFkey_Down_Chk(intKey)
+        Pump()
     End Sub
 
 End Module
