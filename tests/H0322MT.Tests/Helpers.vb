@@ -8,18 +8,22 @@ Public Module Helpers
     '接続文字列は製品の共通設定 (出力フォルダの INI\共通設定.xml) から読む
     Private ReadOnly C_CONNECT As String = CommonSettings(AppDomain.CurrentDomain.BaseDirectory).DocumentElement("XmlConnectString").InnerText
 
+    'strDir\INI\共通設定.xml (画面が読むのは clsCommDB.dll の横のもの)
+    Private Function CommonSettingsFile(Optional strDir As String = Nothing) As String
+        Return Path.Combine(If(strDir, Path.GetDirectoryName(GetType(clsCommDB.mclsCommDB).Assembly.Location)), "INI", "共通設定.xml")
+    End Function
+
     Private Function CommonSettings(strDir As String) As Xml.XmlDocument
         Dim xd As New Xml.XmlDocument
-        xd.Load(Path.Combine(strDir, "INI", "共通設定.xml"))
+        xd.Load(CommonSettingsFile(strDir))
         Return xd
     End Function
 
     '画面が読む共通設定の項目を書き換える (次の起動が読む。KeepSettings の中で使う)
     Public Sub SetCommonSetting(strItem As String, strValue As String)
-        Dim strDir As String = Path.GetDirectoryName(GetType(clsCommDB.mclsCommDB).Assembly.Location)
-        Dim xd As Xml.XmlDocument = CommonSettings(strDir)
+        Dim xd As Xml.XmlDocument = CommonSettings(Nothing)
         xd.DocumentElement(strItem).InnerText = strValue
-        xd.Save(Path.Combine(strDir, "INI", "共通設定.xml"))
+        xd.Save(CommonSettingsFile())
         gobjCommDB = Nothing
     End Sub
 
@@ -102,8 +106,7 @@ Public Module Helpers
         Private ReadOnly mdic As New Dictionary(Of String, Byte())
 
         Public Sub New()
-            For Each strFile As String In {Path.Combine(Path.GetDirectoryName(GetType(clsCommDB.mclsCommDB).Assembly.Location), "INI", "共通設定.xml"),
-                                           Path.Combine(Application.StartupPath, "INI", "H0322MT_仕入入力.xml")}
+            For Each strFile As String In {CommonSettingsFile(), Path.Combine(Application.StartupPath, "INI", "H0322MT_仕入入力.xml")}
                 mdic(strFile) = File.ReadAllBytes(strFile)
             Next
         End Sub
