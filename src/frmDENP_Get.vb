@@ -114,7 +114,7 @@ Namespace FrmDENP_Get
                          " left join TENPO T on T.KAISYA = H.KAISYA and T.CD = H.TENPO" & _
                          " left join SIIRE S on S.KAISYA = H.KAISYA and S.CD = H.SIIRE" & _
                          strWhere & _
-                         " and exists (select 1 from HACYM O where O.SEQ = H.SEQ" & _
+                         " and exists (select 1 from HACYM O where O.KAISYA = H.KAISYA and O.SEQ = H.SEQ" & _
                          " and NVL(O.SIKOSU, 0) < NVL(O.KOSU, 0) and NVL(O.SIENDDATE, 0) = 0)" & _
                          " group by H.SEQ, H.S_DATE, H.DDATE, H.DENP, H.TENPO, H.SIIRE, H.KUBN" & _
                          " order by H.S_DATE desc, H.DENP desc"

@@ -2,7 +2,7 @@
 Public Class OrderTests
 
     '無い番号は断る。F11 で未入荷の発注を選ぶと見出しと残数の行 (タグも) が入り、F12 で入荷数・完了日が付き、
-    'Enter でもう一度読むと残りだけ (入荷済の行は取消で選べない)。検索の数量は自社の行だけ (他社の同じ SEQ の行は数えない)
+    'Enter でもう一度読むと残りだけ (入荷済の行は取消で選べない)。検索の数量・未入荷は自社の行だけ (他社の同じ SEQ の行は見ない)
     <Fact>
     Public Sub LoadOrder_RegisterBooksReceipt()
         Using New GuardSlips
@@ -44,6 +44,18 @@ Public Class OrderTests
 
                 '発注 1 行目のタグ (ラベル 1、10 枚、コメント 2)
                 Assert.Equal("1:10:2", strTag)
+
+                '全部入荷済の発注は、他社に同じ SEQ の未入荷行があっても F11 の一覧に出ない
+                PressF(frm, 3)
+                DbExec("UPDATE HACYM SET SIKOSU = KOSU WHERE KAISYA = 1 AND SEQ = 1")
+                Dim blnListed As Boolean = True
+                DriveDialogs(Function(f)
+                                 blnListed = CType(FindAll(Of DataGridView)(f).First().DataSource, DataTable).Select("DENP = 500").Length > 0
+                                 f.DialogResult = DialogResult.Cancel
+                                 Return True
+                             End Function)
+                PressF(frm, 11)
+                Assert.False(blnListed)
             End Sub)
         End Using
     End Sub
