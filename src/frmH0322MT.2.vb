@@ -220,11 +220,11 @@ Partial Public Class frmH0322MT
             lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni処理店舗)
             cboTenpo.Enabled = False
             lblTenpoCD.Enabled = False
+        Else
+            '店舗に初期値をセットする
+            txtTenpo.Text = gintIni店舗.ToString
+            lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni店舗)
         End If
-
-        '店舗に初期値をセットする
-        txtTenpo.Text = gintIni店舗.ToString
-        lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni店舗)
 
 #End If
 

@@ -723,13 +723,13 @@ Partial Public Class frmH0322MT
         ' XmlSerializerの作成(シリアル化したいオブジェクトの型を指定
         Dim objXS As New XmlSerializer(GetType(XmlData))
 
-        '読み込むファイルを開く
-        objSR = New StreamReader(filePath, System.Text.Encoding.Default)
-
         Try
 
-            ' A failure in reading the file or in the two setup calls that follow closes the
-            ' reader and ends the program.
+            '読み込むファイルを開く
+            objSR = New StreamReader(filePath, System.Text.Encoding.Default)
+
+            ' A failure in opening or reading the file or in the two setup calls that follow
+            ' closes the reader and ends the program.
             mXml画面定義 = CType(objXS.Deserialize(objSR), XmlData)
 
             objSR.Close()
@@ -740,7 +740,7 @@ Partial Public Class frmH0322MT
 
         Catch ex As Exception
 
-            objSR.Close()
+            If objSR IsNot Nothing Then objSR.Close()
             MessageBox.Show("運用設定情報の取得エラー" & vbNewLine _
                             & "プログラムを終了します", "確認", _
                             MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

@@ -491,9 +491,9 @@ Partial Public Class frmH0322MT
                         Else
                             mctrlKey(intI).Text = ""
                             lblTenpoNM.Text = ""
+                            mctrlKey(intI).Text = gintIni店舗.ToString
+                            lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni店舗)
                         End If
-                        mctrlKey(intI).Text = gintIni店舗.ToString
-                        lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni店舗)
                     Case 6
                         mctrlKey(intI).Text = gudt項目(intI).strNewSet
                         lblSiireNM.Text = ""

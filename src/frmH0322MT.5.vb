@@ -404,11 +404,10 @@ Partial Public Class frmH0322MT
             Case Keys.Oemplus, _
                  Keys.Add
                 mintIndex = mrsMeisai.CurrentRow.Index                       '明細行数
-                ' The editor value is read before the cell name is checked; it is used only for
-                ' the JAN test below.
-                objInput = CType(sender, NumericUpDownEditingControl).Value '入力キー
 
                 If mrsMeisai.CurrentCell.Name = "JAN" Then          'JANセル(※1)
+                    ' Only the JAN cell has a numeric editor, so its value is read here.
+                    objInput = CType(sender, NumericUpDownEditingControl).Value '入力キー
                     ' Grid row 0 has no line above it, so the first line never takes part in this.
                     If mintIndex > 0 Then                           '更新の場合、１行目は追加行のコピー元
                         If gudtMeisai(mintIndex + 1).decKOSU = 0 Then                   '数量 = 0(※2)

@@ -453,10 +453,10 @@ Partial Public Class frmH0322MT
                     .decZDKEI_Old = gudtMeisai(intRow).decDKEI
                     .decZUKEI_Old = gudtMeisai(intRow).decUKEI
 
-                    ' mintMaxGyo is counted only for slips that are not order slips. It rises by
-                    ' at most one per line, whatever the gap in intGYO.
+                    ' mintMaxGyo is counted only for slips that are not order slips. It takes the
+                    ' highest intGYO, whatever the gaps.
                     If mintMaxGyo < .intGYO Then
-                        mintMaxGyo = mintMaxGyo + 1
+                        mintMaxGyo = .intGYO
                     End If
 
                 End If
@@ -605,9 +605,8 @@ Partial Public Class frmH0322MT
         gudtGoukei.decTUKEIS = decUKEIS
         gudtGoukei.decTUKEIN = decUKEIN
         gudtGoukei.decNEBIKI = 0
-        ' txtUnsou must already hold numeric text here. CDec raises an exception on an empty
-        ' string, and subTotal_ALL puts "0" into an empty box only after this line.
-        gudtGoukei.decSORYO = CDec(txtUnsou.Text)
+        ' An empty freight box counts as 0; subTotal_ALL puts "0" into it after this line.
+        gudtGoukei.decSORYO = CDec(fncCheck_CLng(txtUnsou.Text))
         ' The stored tax comes from the text box, not from decTAX.
         gudtGoukei.decTAXKIN = CDec(fncCheck_CLng(txtTAX.Text))
         gudtGoukei.decTKKEI = gudtGoukei.decTDKEI

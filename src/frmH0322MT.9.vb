@@ -104,12 +104,14 @@ Partial Public Class frmH0322MT
             CheckHinban = -1
 
         Finally
-            ' The reader is closed on every path, including after Exit Try and after an exception.
+            ' The reader is closed and the command disposed on every path, including after Exit
+            ' Try and after an exception.
             If Not drDB Is Nothing Then
                 If drDB.IsClosed = False Then
                     drDB.Close()
                 End If
             End If
+            cmdDB.Dispose()
         End Try
 
     End Function

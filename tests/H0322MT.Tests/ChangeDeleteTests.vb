@@ -11,6 +11,8 @@ Public Class ChangeDeleteTests
             '担当者 2 (パスワード 1234) で起動し、変更にパスワードを求める設定
             SetCommonSetting("Xml担当者", "2")
             SetCommonSetting("Xml変更Pass", "1")
+            '新しいコードは伝票番号と行番号から作る設定
+            DbExec("UPDATE SYSTM SET SYSVAL = '2' WHERE KAISYA = 1 AND SYSKEY = 'gintJan1Type'")
             RunScreen(Sub(frm)
                 RegisterSlip(frm, "990401", False, "4901234500013", "2", "4901234500051", "1")
                 Dim intSEQ As Integer = CInt(DbInt("SELECT SEQ FROM SITZ WHERE KAISYA = 1 AND DENP = 990401"))
@@ -40,6 +42,13 @@ Public Class ChangeDeleteTests
                 EnterDenp(frm, "990401")
                 Assert.Equal(3, frm.mrsMeisai.RowCount)
                 Assert.Equal("5 4901234500044:3", gudtMeisai(1).decKOSU.ToString("0") & " " & gudtMeisai(2).lngJAN & ":" & gudtMeisai(2).intGYO)
+                '行番号に空きがある伝票に足した JAN 無しの行: 新しいコード (伝票番号 + 行番号 + 部門) は最後の行番号の次
+                For Each strCell As String() In {New String() {"MAKER", "13"}, New String() {"HINBAN", "NEW-2"}, New String() {"BUMON", "20"},
+                                                 New String() {"JAN_NM", "テスト品"}, New String() {"KOSU", "1"}, New String() {"DKIN", "300"}}
+                    Assert.True(EnterCell(frm, 2, strCell(0), strCell(1)), strCell(0))
+                Next
+                PressF(frm, 12)
+                Assert.StartsWith("4:209904014020", DbRows("SELECT GYO, JAN FROM SITZM WHERE KAISYA = 1 AND SEQ = :SEQ AND GYO = 4", "SEQ", intSEQ))
             End Sub)
         End Using
     End Sub

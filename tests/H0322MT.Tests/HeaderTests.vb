@@ -61,6 +61,20 @@ Public Class HeaderTests
         End Sub)
     End Sub
 
+    '店舗固定 (共通設定の固定店舗): 起動時も F6 の後もその店舗のままで、入力できない
+    <Fact>
+    Public Sub FixedStore_KeptAtStartAndAfterF6()
+        Using New KeepSettings
+            SetCommonSetting("XmlKoteiTenpo", "2")
+            RunScreen(Sub(frm)
+                Assert.Equal("2:駅前店:False", frm.txtTenpo.Text & ":" & frm.lblTenpoNM.Text & ":" & frm.txtTenpo.Enabled)
+                PressF(frm, 7)
+                PressF(frm, 6)
+                Assert.Equal("2:駅前店", frm.txtTenpo.Text & ":" & frm.lblTenpoNM.Text)
+            End Sub)
+        End Using
+    End Sub
+
     '日付: カレンダーで選んだ日が入る。±3ヶ月 (システム設定) を超えると警告
     <Fact>
     Public Sub Dates_CalendarAndMonthsWarning()

@@ -65,14 +65,14 @@ Public Module Helpers
             Function(r) String.Join(":", r.ItemArray.Select(Function(o) If(TypeOf o Is Decimal, CDec(o).ToString("0"), o.ToString)))))
     End Function
 
-    '伝票が書く表を控え、Dispose で元に戻す
+    '伝票が書く表とシステム設定を控え、Dispose で元に戻す
     Public Class GuardSlips
         Implements IDisposable
 
         Private ReadOnly mdic As New Dictionary(Of String, DataTable)
 
         Public Sub New()
-            For Each strTable As String In {"SITZ", "SITZM", "TAGTR", "SYOHN", "HACY", "HACYM", "COUNTER"}
+            For Each strTable As String In {"SITZ", "SITZM", "TAGTR", "SYOHN", "HACY", "HACYM", "COUNTER", "SYSTM"}
                 mdic(strTable) = DbTable("SELECT * FROM " & strTable)
             Next
         End Sub

@@ -68,7 +68,11 @@ Public Class LineTests
         RunScreen(Sub(frm)
             StartSlip(frm, "1", "990103")
             Assert.True(EnterCell(frm, 0, "MAKER", "11"))
-            Assert.True(EnterCell(frm, 0, "HINBAN", "PS-200"))
+            '文字のセルではプラスキーは何もしない
+            Dim ctl As Control = EditCell(frm, 0, "HINBAN", "PS-200")
+            PressKey(ctl, Keys.Add)
+            GridKey(frm, Keys.Enter)
+            Assert.False(ctl.Visible)
             With gudtMeisai(1)
                 Assert.Equal("ポロシャツ ブルー L:10:1800:10", .strNAME & ":" & .intBUMON & ":" & .decDKIN.ToString("0") & ":" & .decTAXRATE_D.ToString("0"))
             End With

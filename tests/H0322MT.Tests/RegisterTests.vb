@@ -18,6 +18,8 @@ Public Class RegisterTests
                 EnterLine(frm, 3, "4901234500020", "1")
                 ToggleDelete(frm, 3)
                 EnterLine(frm, 4, "4901234500075", "2")
+                '運送費を空にしたまま (ボックスを離れずに) F12
+                frm.txtUnsou.Text = ""
 
                 PressF(frm, 12)
                 Assert.Contains(Seen, Function(s) s.Contains("新規登録処理"))
@@ -26,8 +28,8 @@ Public Class RegisterTests
                 Assert.Equal("", frm.txtDenp.Text)
             End Sub)
 
-            Assert.Equal("1:1:1:10:9700:1:1:H0322MT",
-                         DbRows("SELECT TENPO, KUBN, SIIRE, TKOSU, TDKEIN, DENPR, TANTO, PGMID FROM SITZ WHERE KAISYA = 1 AND DENP = 990201"))
+            Assert.Equal("1:1:1:10:9700:0:1:1:H0322MT",
+                         DbRows("SELECT TENPO, KUBN, SIIRE, TKOSU, TDKEIN, SORYO, DENPR, TANTO, PGMID FROM SITZ WHERE KAISYA = 1 AND DENP = 990201"))
             Dim intSEQ As Integer = CInt(DbInt("SELECT SEQ FROM SITZ WHERE KAISYA = 1 AND DENP = 990201"))
             Dim lngNew As Long = DbInt("SELECT JAN FROM SITZM WHERE KAISYA = 1 AND SEQ = :SEQ AND BGYO = 0 AND GYO = 3", "SEQ", intSEQ)
             Assert.Equal("1:4901234500013:2 2:4901234500051:1 3:" & lngNew & ":5 4:4901234500075:2",
