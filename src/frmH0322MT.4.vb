@@ -489,8 +489,6 @@ Partial Public Class frmH0322MT
                             mctrlKey(intI).Text = gintIni処理店舗.ToString
                             lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni処理店舗)
                         Else
-                            mctrlKey(intI).Text = ""
-                            lblTenpoNM.Text = ""
                             mctrlKey(intI).Text = gintIni店舗.ToString
                             lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni店舗)
                         End If
