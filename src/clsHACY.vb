@@ -61,11 +61,11 @@ Namespace clsHACY
 
         Public mudtKey As Data_Key
         Public mudtM(0) As Data_M
-        Public mintM_Raed_Max As Integer
+        Public mintM_Read_Max As Integer
         Public mintKaisya As Integer
 
         ''' <summary>
-        ''' mudtKey の発注の行を mudtM(1…mintM_Raed_Max) に読む (intGyo > 0 の時はその行だけ、キーの 0 の項目は
+        ''' mudtKey の発注の行を mudtM(1…mintM_Read_Max) に読む (intGyo > 0 の時はその行だけ、キーの 0 の項目は
         ''' 条件から外す)。キーは最初に読んだ伝票で補う。読めた時 True (0 行でも True)、エラーの時 False。
         ''' </summary>
         Public Function FncHACYU_DATA_Get(ByVal intGyo As Integer) As Boolean
@@ -77,16 +77,16 @@ Namespace clsHACY
                                   " inner join HACYM M on M.KAISYA = H.KAISYA and M.SEQ = H.SEQ" &
                                   fncKeyWhere(lst, intGyo) &
                                   " order by H.SEQ, M.GYO", lst.ToArray)
-                mintM_Raed_Max = dtb.Rows.Count
-                ReDim mudtM(mintM_Raed_Max)
-                For intI As Integer = 1 To mintM_Raed_Max
+                mintM_Read_Max = dtb.Rows.Count
+                ReDim mudtM(mintM_Read_Max)
+                For intI As Integer = 1 To mintM_Read_Max
                     mudtM(intI) = CType(clsSITZ.ClsDBCmd.fncFromRow(New Data_M, dtb.Rows(intI - 1)), Data_M)
                 Next
-                If mintM_Raed_Max > 0 Then mudtKey = CType(clsSITZ.ClsDBCmd.fncFromRow(mudtKey, dtb.Rows(0)), Data_Key)
+                If mintM_Read_Max > 0 Then mudtKey = CType(clsSITZ.ClsDBCmd.fncFromRow(mudtKey, dtb.Rows(0)), Data_Key)
                 Return True
             Catch ex As Exception
                 gobjCommDB.psbログ出力ERR(gstrPGMID, db.mstrSQL, ex)
-                mintM_Raed_Max = 0
+                mintM_Read_Max = 0
                 Return False
             End Try
         End Function

@@ -156,7 +156,7 @@ Namespace clsSITZ
         Public mudtMB(0) As Data_M
         Public mudtT As Data_T
         Public mintKaisya As Integer
-        Public mintM_Raed_Max As Integer
+        Public mintM_Read_Max As Integer
         Public mintM_udt_Max As Integer
         Public mintMB_udt_Max As Integer
         Public mintTNMTNO As Integer
@@ -196,7 +196,7 @@ Namespace clsSITZ
         End Function
 
         ''' <summary>
-        ''' mudtKey.intSEQ の伝票を読む: mudtKey・合計 mudtT・明細 mudtM(1…mintM_Raed_Max) (構成品の行は除く)。
+        ''' mudtKey.intSEQ の伝票を読む: mudtKey・合計 mudtT・明細 mudtM(1…mintM_Read_Max) (構成品の行は除く)。
         ''' </summary>
         Public Function FncSITZ_DATA_Get() As Boolean
             Dim db As New ClsDBCmd
@@ -210,9 +210,9 @@ Namespace clsSITZ
 
                 dtb = db.fncTable("select * from SITZM where KAISYA = :KAISYA and SEQ = :SEQ and BGYO = 0 order by GYO",
                                   "KAISYA", mintKaisya, "SEQ", mudtKey.intSEQ)
-                mintM_Raed_Max = dtb.Rows.Count
-                ReDim mudtM(mintM_Raed_Max)
-                For intI As Integer = 1 To mintM_Raed_Max
+                mintM_Read_Max = dtb.Rows.Count
+                ReDim mudtM(mintM_Read_Max)
+                For intI As Integer = 1 To mintM_Read_Max
                     mudtM(intI) = CType(ClsDBCmd.fncFromRow(New Data_M, dtb.Rows(intI - 1)), Data_M)
                 Next
                 Return True

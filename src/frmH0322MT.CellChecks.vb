@@ -22,7 +22,7 @@ Partial Public Class frmH0322MT
         Dim intJAN1 As Integer
         Dim intReturn As Integer
 
-        intRowCnt = CType(Me.mrsMeisai.CurrentRow, GrapeCity.Win.MultiRow.Section).Index
+        intRowCnt = Me.mrsMeisai.CurrentRow.Index
 
         strCellVal = Trim(e.FormattedValue)
         strMsg = ""
@@ -77,7 +77,7 @@ Partial Public Class frmH0322MT
                 ' An orange first cell marks an error row; a valid JAN turns it green-yellow and
                 ' clears intERR.
                 If Me.mrsMeisai.Rows(intRowCnt).Cells(0).Style.BackColor = Color.Orange Then
-                    Call ChageRowColor(intRowCnt, Color.GreenYellow)
+                    Call ChangeRowColor(intRowCnt, Color.GreenYellow)
                     gudtMeisai(intRowCnt + 1).intERR = 0
                 End If
                 mstrNextFocus = "KOSU"
@@ -244,7 +244,7 @@ Partial Public Class frmH0322MT
                         ' Codes are compared numerically after trimming; a negative code never
                         ' matches and fails below.
                         If 0 < intWork AndAlso intWork = CInt(Val(Trim(strNOWNAME))) Then
-                            gudtMeisai(intRowCnt + 1).intLABELNO = CInt(intWork)
+                            gudtMeisai(intRowCnt + 1).intLABELNO = intWork
                             Return 0
                         End If
                     Next
@@ -507,14 +507,14 @@ ERROR_部門コードNasi:
         '    -1:入力値無効;
         'ﾒﾓ:部門が入力されたら一式を取り込む。
         '**************************************************************************
-        Dim fncRet As Integer
+        Dim intRet As Integer
         Dim intKUBN As Integer
         Dim strMsg As String
         Dim intNDATE As Integer
         Dim strWork As String
 
         ' Stays -1 unless the department is found and passes the consignment checks.
-        fncRet = -1
+        intRet = -1
         strMsg = ""
         intNDATE = fncCheck_CInt(txtDDate.Text)
 
@@ -547,7 +547,7 @@ ERROR_部門コードNasi:
         If Trim(gudtMeisai(intMRow + 1).strNAME) = "" Or gbln部門名優先 Then
             gudtMeisai(intMRow + 1).strNAME = gobjBumon.mudtBUMON(0).mstrNM
         End If
-        fncRet = 0
+        intRet = 0
         intKUBN = gobjBumon.mudtBUMON(0).mintSIRTAX
         ' Same override as in fncCell_HINBAN: a non-blank lblSOUGAKU forces class 1 unless the
         ' master says 2.
@@ -607,9 +607,9 @@ ERROR_処理終了:
             If Not mblnChk_Cancel Then
                 MessageBox.Show(strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
-            fncRet = -1
+            intRet = -1
         End If
-        Return fncRet
+        Return intRet
 
     End Function
 

@@ -389,7 +389,7 @@ Partial Public Class frmH0322MT
             Exit Sub
         End If
 
-        Dim mintIndex As Integer        '明細行数
+        Dim intIndex As Integer        '明細行数
         Dim objInput As Object          '入力キー
         Select Case e.KeyCode
                 '-- 左方向キー………Skip
@@ -403,20 +403,20 @@ Partial Public Class frmH0322MT
                 '-- プラスキー（テンキー含む）
             Case Keys.Oemplus, _
                  Keys.Add
-                mintIndex = mrsMeisai.CurrentRow.Index                       '明細行数
+                intIndex = mrsMeisai.CurrentRow.Index                       '明細行数
 
                 If mrsMeisai.CurrentCell.Name = "JAN" Then          'JANセル(※1)
                     ' Only the JAN cell has a numeric editor, so its value is read here.
                     objInput = CType(sender, NumericUpDownEditingControl).Value '入力キー
                     ' Grid row 0 has no line above it, so the first line never takes part in this.
-                    If mintIndex > 0 Then                           '更新の場合、１行目は追加行のコピー元
-                        If gudtMeisai(mintIndex + 1).decKOSU = 0 Then                   '数量 = 0(※2)
+                    If intIndex > 0 Then                           '更新の場合、１行目は追加行のコピー元
+                        If gudtMeisai(intIndex + 1).decKOSU = 0 Then                   '数量 = 0(※2)
                             If CLng(objInput) = 0 Then              'JANコードが未入力の場合(※3)
                                 '数量=未入力 かつ JAN=1件 の場合
-                                gudtMeisai(mintIndex + 1) = gudtMeisai(mintIndex)
-                                gudtMeisai(mintIndex + 1).decKOSU = 0           '数量のクリア
-                                gudtMeisai(mintIndex + 1).lngJAN = 0            'JANクリア
-                                CType(sender, NumericUpDownEditingControl).Value = gudtMeisai(mintIndex + 1).lngJAN
+                                gudtMeisai(intIndex + 1) = gudtMeisai(intIndex)
+                                gudtMeisai(intIndex + 1).decKOSU = 0           '数量のクリア
+                                gudtMeisai(intIndex + 1).lngJAN = 0            'JANクリア
+                                CType(sender, NumericUpDownEditingControl).Value = gudtMeisai(intIndex + 1).lngJAN
                                 e.Handled = True
                                 Call SelectionActions.MoveToNextCell.Execute(mrsMeisai)
                                 Exit Sub
@@ -466,14 +466,14 @@ Partial Public Class frmH0322MT
     '''     -1    : Set NG</returns>
     '''*******************************************************************************
     Private Function fncShowMaster(ByRef sender As Object, Optional ByVal blnDoubleClick As Boolean = False) As Integer
-        Dim mint区分 As Integer                                                     '区分
-        Dim mintIndex As Integer                                                    '明細行
-        Dim mintRtn As Integer                                                      '戻り
+        Dim int区分 As Integer                                                     '区分
+        Dim intIndex As Integer                                                    '明細行
+        Dim intRtn As Integer                                                      '戻り
         '-- 初期化 -----
-        Dim mlng戻り As Integer = -1
+        Dim int戻り As Integer = -1
         ' With no rows CurrentRow cannot be used, so the lookup stops at -1.
-        If mrsMeisai.RowCount <= 0 Then Return mlng戻り
-        mintIndex = mrsMeisai.CurrentRow.Index
+        If mrsMeisai.RowCount <= 0 Then Return int戻り
+        intIndex = mrsMeisai.CurrentRow.Index
 
         '-- JAN項目以外の場合 -----
         Select Case mrsMeisai.CurrentCell.Name
@@ -499,14 +499,14 @@ Partial Public Class frmH0322MT
                     If .mblnOutFlag = True Then
                         CType(sender, NumericUpDownEditingControl).Value = .mlngOutCD      'エディットテキストに入力
                         Call SelectionActions.MoveToNextCell.Execute(mrsMeisai)
-                        mlng戻り = 0
+                        int戻り = 0
                     End If
                 End With
-                Return mlng戻り
+                Return int戻り
 
             Case "MAKER"
                 '-- ブランド一覧の場合 -----
-                mint区分 = 9
+                int区分 = 9
             Case "HINBAN"
                 '-- 品番一覧の場合 -----
                 With mrsMeisai
@@ -514,21 +514,21 @@ Partial Public Class frmH0322MT
                     ' sender as a NumericUpDownEditingControl.
                     Dim strCurrentCD As String = CType(sender, System.Windows.Forms.TextBox).Text
                     ' The list is narrowed by the maker already held for this line in the array.
-                    Dim intMAKER As Integer = gudtMeisai(CType(.CurrentRow, GrapeCity.Win.MultiRow.Section).Index + 1).intMAKER    '直前のブランドを追っている
+                    Dim intMAKER As Integer = gudtMeisai(.CurrentRow.Index + 1).intMAKER    '直前のブランドを追っている
 
                     Dim strSQL As String = MakeSQLJanList(strCurrentCD, intMAKER)
                     '’ ＳＱＬ文発行
                     Dim dtbList As New DataTable
                     ' Nothing here means 0, so "no selection" is any value not greater than 0.
                     Dim lng選択JANCD As Long = Nothing
-                    mintRtn = gobjHACY.FncSQL_DataTable_EXEC(strSQL, dtbList)
+                    intRtn = gobjHACY.FncSQL_DataTable_EXEC(strSQL, dtbList)
                     ' The SQL result count is used as the row count. With exactly one match the
                     ' JAN is taken without a list, except when gbln開成商事 is set, where the list is
                     ' always shown.
-                    If mintRtn = 1 And Not gbln開成商事 Then       '開成商事の場合は一覧表示必須
+                    If intRtn = 1 And Not gbln開成商事 Then       '開成商事の場合は一覧表示必須
                         lng選択JANCD = CType(dtbList.Rows(0)("JAN"), Long)
 
-                    ElseIf mintRtn > 0 Then
+                    ElseIf intRtn > 0 Then
 
                         Dim frmList As New frmJanList(strCurrentCD, dtbList)
                         Call frmList.ShowDialog()
@@ -543,8 +543,8 @@ Partial Public Class frmH0322MT
                     End If
                     'フォームクローズ後の処理-----------
                     If 0 < lng選択JANCD Then
-                        mrsMeisai.Item(mintIndex, "JAN").Value = lng選択JANCD
-                        Dim strErr As String = fncCell_JAN(mintIndex, lng選択JANCD)
+                        mrsMeisai.Item(intIndex, "JAN").Value = lng選択JANCD
+                        Dim strErr As String = fncCell_JAN(intIndex, lng選択JANCD)
                         ' A supplier mismatch returns -1 without a message. Other errors show a
                         ' warning unless mblnChk_Cancel is set.
                         If strErr = gstrMsg仕入先不一致 Then
@@ -557,9 +557,9 @@ Partial Public Class frmH0322MT
                             Return -1
                         Else
                             'ワーニングクリア
-                            If .Rows(mintIndex).Cells(0).Style.BackColor = Color.Orange Then
-                                Call ChageRowColor(mintIndex, Color.GreenYellow)                                '行のカラー戻す
-                                gudtMeisai(mintIndex + 1).intERR = 0                                            'wエラーフラグ
+                            If .Rows(intIndex).Cells(0).Style.BackColor = Color.Orange Then
+                                Call ChangeRowColor(intIndex, Color.GreenYellow)                                '行のカラー戻す
+                                gudtMeisai(intIndex + 1).intERR = 0                                            'wエラーフラグ
                             End If
                         End If
                     Else
@@ -573,14 +573,14 @@ Partial Public Class frmH0322MT
 
             Case "BUMON"
                 '-- 部門一覧の場合 -----
-                mint区分 = 5
+                int区分 = 5
 
             Case "COLOR"
                 '-- カラー一覧の場合 ----- 
                 If gblnColorNameType = True Then                                                 'カラー名称入力の場合(※1)
                     Return -1
                 Else
-                    mint区分 = 138
+                    int区分 = 138
                 End If
 
             Case "SIZE"
@@ -588,12 +588,12 @@ Partial Public Class frmH0322MT
                 If gblnSizeNameType = True Then                                                 'サイズ名称入力の場合(※1)
                     Return -1
                 Else
-                    mint区分 = 136
+                    int区分 = 136
                 End If
 
             Case "KISETU"
                 '-- 季節一覧の場合 -----
-                mint区分 = 133
+                int区分 = 133
 
             Case "TAG"
                 '-- タグ一覧の場合 -----
@@ -615,14 +615,14 @@ Partial Public Class frmH0322MT
         End Select
 
         '-- V 参照ヘルプ処理 -----
-        mintRtn = CType(fnc検索ByMasterGet(mint区分, Nothing), Integer)
+        intRtn = fnc検索ByMasterGet(int区分, Nothing)
         '-- 戻りが正の場合…表示
-        If 0 <= mintRtn Then
-            CType(sender, Control).Text = mintRtn.ToString                                              'エディットテキストに入力
+        If 0 <= intRtn Then
+            CType(sender, Control).Text = intRtn.ToString                                              'エディットテキストに入力
             Call SelectionActions.MoveToNextCell.Execute(mrsMeisai)
         End If
 
-        Return mintRtn
+        Return intRtn
 
     End Function
 
@@ -640,18 +640,18 @@ Partial Public Class frmH0322MT
     '''-------------------------------------------------------------------------------
     Private Sub mrsMeisai_CellValidating(ByVal sender As Object, ByVal e As GrapeCity.Win.MultiRow.CellValidatingEventArgs) Handles mrsMeisai.CellValidating
 
-        Dim mintIndex As Integer                ' 明細行
-        Dim mintRtn As Integer                  ' Validating戻り
+        Dim intIndex As Integer                ' 明細行
+        Dim intRtn As Integer                  ' Validating戻り
 
         '-- 入力値のチェック(行単位) --------------------------------------------
-        mintIndex = mrsMeisai.CurrentRow.Index
-        mintRtn = fncCheckSet_MrsValue(sender, e)
+        intIndex = mrsMeisai.CurrentRow.Index
+        intRtn = fncCheckSet_MrsValue(sender, e)
 
-        If mintRtn = 0 Then                             ' 0001 エラー無し
+        If intRtn = 0 Then                             ' 0001 エラー無し
             ' The edit is committed before subDisp_MeisaiArray reads the row, so the array and
             ' totals see the new value and not the old one.
             mrsMeisai.EndEdit()                         ' エディットテキストの確定
-            subDisp_MeisaiArray(mintIndex)              ' 取得した値を配列へ
+            subDisp_MeisaiArray(intIndex)              ' 取得した値を配列へ
             subTotal_Mrs(True)                          ' 合計表示
         Else
             ' While mblnChk_Cancel is True, a rejected value neither blocks the move nor raises a
@@ -660,7 +660,7 @@ Partial Public Class frmH0322MT
                 e.Cancel = True                         ' フォーカス移動キャンセル
                 ' A result of 1 passes focus through txtGoukei before it returns to the grid;
                 ' other errors go straight back to the grid.
-                If mintRtn = 1 Then
+                If intRtn = 1 Then
                     txtGoukei.Focus()
                 End If
                 mrsMeisai.Focus()                       ' 自グリッドへのフォーカス

@@ -434,7 +434,7 @@ Partial Public Class frmH0322MT
 
                 If .intERR = 99999999 Then
                     '色付け
-                    ChageRowColor(intArr, Color.Orange)
+                    ChangeRowColor(intArr, Color.Orange)
                 End If
 
                 SetForeColor(intArr)
@@ -444,7 +444,7 @@ Partial Public Class frmH0322MT
                     ' Order lines with an end date cannot be selected and are shown gray.
                     If gobjHACY.mudtM(intRow).intSIENDDATE > 0 Then
                         mrsMeisai.Rows(intArr).Selectable = False
-                        ChageRowColor(intArr, Color.Gainsboro)
+                        ChangeRowColor(intArr, Color.Gainsboro)
                     End If
                 Else
                     gudtIniValue(intRow).decNowSIIRE = .decKOSU

@@ -276,13 +276,13 @@ Partial Public Class frmH0322MT
     End Sub
 
     '******************************************************
-    '   Name:       ChageRowColor
+    '   Name:       ChangeRowColor
     '   Contents:   行の色を設定
     '   Argument:   
     '              (I)intMRow As Integer      '処理対象行
     '   Return:     なし
     '******************************************************
-    Private Sub ChageRowColor(ByVal intMRow As Integer,
+    Private Sub ChangeRowColor(ByVal intMRow As Integer,
                               ByVal color As System.Drawing.Color)
 
         '行の色を変える

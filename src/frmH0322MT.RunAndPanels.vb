@@ -128,11 +128,11 @@ Partial Public Class frmH0322MT
         Dim intRet As DialogResult
         Dim strMsg As String = ""
         Dim strActionName As String = ""
-        Dim lngGoukei As Integer
+        Dim intGoukei As Integer
         Dim intLine As Integer
         Dim strUpdate As String
 
-        lngGoukei = fncCheck_CInt(txtGoukei.Text)
+        intGoukei = fncCheck_CInt(txtGoukei.Text)
 
         ' Set before the first check, so it is set even when a check returns early.
         mblnDoubleAction = True
@@ -181,7 +181,7 @@ Partial Public Class frmH0322MT
 
         '③ 総合計額と計算額の検証
         If gintIni合計検証 <> 0 Then
-            If lngGoukei <> mlng総合計額 Then
+            If intGoukei <> mlng総合計額 Then
                 strMsg = "伝票合計額が計算額と異なります。" & vbNewLine & "      処理を中止します。"
                 MessageBox.Show(strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 txtGoukei.Focus()
@@ -237,7 +237,7 @@ Partial Public Class frmH0322MT
             .mintM_udt_Max = mrsMeisai.RowCount - 1
             .mintMB_udt_Max = .mudtMB.Length - 1
 
-            .mintM_Raed_Max = gintReadMax
+            .mintM_Read_Max = gintReadMax
             .mudtT = gudtGoukei
 
         End With
@@ -415,7 +415,7 @@ Partial Public Class frmH0322MT
         Dim SSDATE, ESDATE As Integer
         Dim ZKOSU As Decimal
 
-        Dim lngRow As Integer
+        Dim intRow As Integer
 
         Dim strError As String = ""
         Dim I As Integer
@@ -432,13 +432,13 @@ Partial Public Class frmH0322MT
         '単価を使用中の場合２行目のデータをSITREIRU  汎用部品を共通にするため2行目以降でd判断している
 
         For I = 0 To mrsMeisai.RowCount - 2
-            lngRow = I + 1
+            intRow = I + 1
 
             ' Lines added on this screen (intGYO = 0) and then marked deleted are skipped entirely
             ' and never reported as errors.
-            If Not (gudtMeisai(lngRow).intchkDelete = 1 AndAlso gudtMeisai(lngRow).intGYO = 0) Then   '' 追加行かつ削除の場合　対象外
-                If fncGet_SS_ES_DATE(gobjSITZ.mudtKey, gudtMeisai(lngRow).lngJAN, SSDATE, ESDATE, ZKOSU) Then
-                    With gudtMeisai(lngRow)
+            If Not (gudtMeisai(intRow).intchkDelete = 1 AndAlso gudtMeisai(intRow).intGYO = 0) Then   '' 追加行かつ削除の場合　対象外
+                If fncGet_SS_ES_DATE(gobjSITZ.mudtKey, gudtMeisai(intRow).lngJAN, SSDATE, ESDATE, ZKOSU) Then
+                    With gudtMeisai(intRow)
                         ' For KUBN 1 and 11 the saved quantity is taken off ZKOSU; for other kinds
                         ' it is added. Example with old 5 and new 8: KUBN 1 gives ZKOSU - 3 and
                         ' other kinds give ZKOSU + 3. On delete, KUBN 1 adds the old 5 back and
@@ -466,7 +466,7 @@ Partial Public Class frmH0322MT
                     End With
 
                     '' 入荷後の商品更新時は-99999にする
-                    With gudtMeisai(lngRow)
+                    With gudtMeisai(intRow)
                         ' This replaces whatever quantity the branches above computed.
                         If .intHSDate = 0 Or (.intchkDelete = 1 And .intGYO = 0) Then
                             ZKOSU = (-99999)
@@ -475,13 +475,13 @@ Partial Public Class frmH0322MT
 
 
                     ' Only a return value of exactly 1 counts as success.
-                    If Not fncUpDate_SS_ES_DATE(gobjSITZ.mudtKey, gudtMeisai(lngRow).lngJAN, SSDATE, ESDATE, ZKOSU) = 1 Then
-                        strError &= gudtMeisai(lngRow).lngJAN.ToString & vbCrLf
+                    If Not fncUpDate_SS_ES_DATE(gobjSITZ.mudtKey, gudtMeisai(intRow).lngJAN, SSDATE, ESDATE, ZKOSU) = 1 Then
+                        strError &= gudtMeisai(intRow).lngJAN.ToString & vbCrLf
                     End If
 
                 Else
                     ' A failed read is reported the same way as a failed update.
-                    strError &= gudtMeisai(lngRow).lngJAN.ToString & vbCrLf
+                    strError &= gudtMeisai(intRow).lngJAN.ToString & vbCrLf
                 End If
             End If
         Next

@@ -203,19 +203,19 @@ Partial Public Class frmH0322MT
     ''' <summary>
     ''' 商品マスター スプレッドを検索して、同一JANがあればそれを採用する。
     ''' </summary>
-    ''' <param name="intCneckIndex">チェックするインデックス</param>
+    ''' <param name="intCheckIndex">チェックするインデックス</param>
     ''' <returns>同一JANがあればその値、なければ-1を返す。</returns>
     ''' <remarks></remarks>
-    Private Function fncGetSameJanFromMrs(ByVal intCneckIndex As Integer) As Long
+    Private Function fncGetSameJanFromMrs(ByVal intCheckIndex As Integer) As Long
         '前の行から同一JANがないか探す
-        Dim udtCheckMeisai As clsSITZ.ClsSITZ.Data_M = gudtMeisai(intCneckIndex)
+        Dim udtCheckMeisai As clsSITZ.ClsSITZ.Data_M = gudtMeisai(intCheckIndex)
 
         Dim blnColorEqual As Boolean
         Dim blnSizeEqual As Boolean
 
         ' Only earlier rows are scanned and the first match wins. For index 1 the loop is empty
         ' and -1 is returned.
-        For intCntI As Integer = 1 To intCneckIndex - 1
+        For intCntI As Integer = 1 To intCheckIndex - 1
             With gudtMeisai(intCntI)
                 blnColorEqual = False
                 blnSizeEqual = False
@@ -271,25 +271,25 @@ Partial Public Class frmH0322MT
 
         Dim strMsg As String = ""
         Dim blnFound As Boolean = False
-        Dim lngDenpCount As Integer
+        Dim intDenpCount As Integer
 
         ' Exactly one matching slip is required. A negative count, zero and more than one each get
         ' their own message; the ranges do not overlap.
-        lngDenpCount = CInt(fncGetDenpCount(blnFullKey))
+        intDenpCount = fncGetDenpCount(blnFullKey)
 
-        If lngDenpCount < 0 Then
+        If intDenpCount < 0 Then
 
             strMsg = "伝票番号のチェック エラー。"
 
         End If
 
-        If lngDenpCount = 0 Then
+        If intDenpCount = 0 Then
 
             strMsg = "この仕入伝票はありません。"
 
         End If
 
-        If lngDenpCount > 1 Then
+        If intDenpCount > 1 Then
 
             strMsg = "この仕入伝票は複数あります。  F11 検索 で選択して下さい。"
 
@@ -324,7 +324,7 @@ Partial Public Class frmH0322MT
     Private Sub sub表示_1仕入伝票()
         Dim strMsg As String = ""
 
-        gintReadMax = gobjSITZ.mintM_Raed_Max
+        gintReadMax = gobjSITZ.mintM_Read_Max
 
         '頭に追加する分を足す
         ReDim gudtMeisai(gintReadMax + 5)
@@ -761,7 +761,7 @@ Partial Public Class frmH0322MT
 
             ' This runs only when the read succeeded. A failed read returns False without a
             ' message.
-            If gobjHACY.mintM_Raed_Max <= 0 Then
+            If gobjHACY.mintM_Read_Max <= 0 Then
 
                 strMsg = "この発注伝票はありません。" & vbNewLine & _
                                      "    処理を中止します"
@@ -787,7 +787,7 @@ Partial Public Class frmH0322MT
         Dim strMsg As String = ""
 
         ' The header is filled from detail row 1 and from the order key.
-        gintReadMax = gobjHACY.mintM_Raed_Max
+        gintReadMax = gobjHACY.mintM_Read_Max
 
         subToMeisaiFromObjHacy(gobjHACY, gintReadMax)
 
@@ -845,7 +845,7 @@ Partial Public Class frmH0322MT
         Dim intMRowCount As Integer
         fncCheck同一発注日 = False
         ' The row count is taken before the key is rewritten and the check runs.
-        intMRowCount = objHacyDenp.mintM_Raed_Max
+        intMRowCount = objHacyDenp.mintM_Read_Max
         gobjHACY.mintKaisya = gintIni会社
         With gobjHACY.mudtKey
             .intKAISYA = gintIni会社

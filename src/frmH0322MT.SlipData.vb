@@ -304,7 +304,7 @@ Partial Public Class frmH0322MT
 
                 ' The order line counts only when it is read and its first line has the same
                 ' product code. Otherwise the link is cleared.
-                If gobjHACY.FncHACYU_DATA_Get(.intHGyo) = True AndAlso 0 < gobjHACY.mintM_Raed_Max AndAlso gobjHACY.mudtM(1).lngJAN = .lngJAN Then
+                If gobjHACY.FncHACYU_DATA_Get(.intHGyo) = True AndAlso 0 < gobjHACY.mintM_Read_Max AndAlso gobjHACY.mudtM(1).lngJAN = .lngJAN Then
                     '発注読込存在
                     If .intchkDelete = 1 Or genmMode = 処理Mode.削除 Then
                         '要注意（マイナス　＊＊＊＊） 入力と逆に戻す時
@@ -413,12 +413,12 @@ Partial Public Class frmH0322MT
 
     End Function
     ''' <summary>
-    ''' Searches only the rows before intCneckGyo. Returns a one-based array index, or -1.
+    ''' Searches only the rows before intCheckGyo. Returns a one-based array index, or -1.
     ''' </summary>
-    Private Function fncCheckSameHINBAN2(ByVal strHINBAN As String, ByVal intCneckGyo As Integer) As Integer
+    Private Function fncCheckSameHINBAN2(ByVal strHINBAN As String, ByVal intCheckGyo As Integer) As Integer
         Dim intIndex As Integer
 
-        For intIndex = 1 To intCneckGyo - 1
+        For intIndex = 1 To intCheckGyo - 1
 
             With gudtMeisai(intIndex)
                 If strHINBAN = .strHINBAN And .intchkDelete = 0 Then
@@ -434,13 +434,13 @@ Partial Public Class frmH0322MT
     ''' Returns the product code of an earlier undeleted row whose item number, color, size and all
     ''' four prices match. Returns -1 when there is no match.
     ''' </summary>
-    Private Function fncGetJanCheckSameDataSITZ(ByVal intCneckIndex As Integer) As Long
+    Private Function fncGetJanCheckSameDataSITZ(ByVal intCheckIndex As Integer) As Long
         Dim intIndex As Integer
         Dim udtCheckData As clsSITZ.ClsSITZ.Data_M
 
-        udtCheckData = gobjSITZ.mudtM(intCneckIndex)
+        udtCheckData = gobjSITZ.mudtM(intCheckIndex)
 
-        For intIndex = 1 To intCneckIndex - 1
+        For intIndex = 1 To intCheckIndex - 1
             With gobjSITZ.mudtM(intIndex)
                 If .strHINBAN = udtCheckData.strHINBAN _
                     And .strCOLONAME = udtCheckData.strCOLONAME _
@@ -492,7 +492,7 @@ Partial Public Class frmH0322MT
         Dim intZeikbn As Integer
         Dim strMsg As String
         Dim intTenpo As Integer
-        Dim date売上日 As Integer
+        Dim int売上日 As Integer
 
         fncCell_JAN = ""
         strMsg = ""
@@ -583,20 +583,20 @@ Partial Public Class frmH0322MT
 
         strTAX2 = ""
 
-        date売上日 = fncCheck_CInt(Me.txtDDate.Text)
+        int売上日 = fncCheck_CInt(Me.txtDDate.Text)
 
         ''売上日の税率が必要となる
         With gudtMeisai(intMRow + 1)
             .intTAXNO = gobjSYOHN.mudtSYOHN(0).EffectiveTaxNo1
             ' Rates are looked up for the sales date in txtDDate. A negative rate means no tax
             ' master entry.
-            .decTAXRATE = GetTaxRate(TaxNo.No1, gobjSYOHN.mudtSYOHN(0), date売上日)
+            .decTAXRATE = GetTaxRate(TaxNo.No1, gobjSYOHN.mudtSYOHN(0), int売上日)
             If .decTAXRATE < 0 Then
                 Return "税マスターに該当の売上税コードが在りません"
             End If
 
             .intTAXNO_D = gobjSYOHN.mudtSYOHN(0).EffectiveTaxNoD
-            .decTAXRATE_D = GetTaxRate(TaxNo.D, gobjSYOHN.mudtSYOHN(0), date売上日)
+            .decTAXRATE_D = GetTaxRate(TaxNo.D, gobjSYOHN.mudtSYOHN(0), int売上日)
             If .decTAXRATE_D < 0 Then
                 Return "税マスターに該当の仕入税コードが在りません"
             End If

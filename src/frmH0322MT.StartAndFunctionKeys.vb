@@ -89,8 +89,8 @@ Partial Public Class frmH0322MT
         mblnModeASP = False
 
 
-        Dim obi As System.Diagnostics.FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(gstrAPL_PATH & "\clsCommDB.dll")
-        If Val(obi.ProductVersion.Replace(".", "")) >= 2050 Then
+        Dim objVersion As System.Diagnostics.FileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(gstrAPL_PATH & "\clsCommDB.dll")
+        If Val(objVersion.ProductVersion.Replace(".", "")) >= 2050 Then
             If gobjCommDB.gintSYS_TYPE = 1 Then
                 mblnModeASP = True
             End If
@@ -385,9 +385,9 @@ Partial Public Class frmH0322MT
                     .txtDenp.Enabled = True
                 End If
 
-                .lblTenpoNM.BackColor = Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
-                .lblSiireNM.BackColor = Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
-                .lblTantoNM.BackColor = Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
+                .lblTenpoNM.BackColor = Color.FromArgb(192, 255, 255)
+                .lblSiireNM.BackColor = Color.FromArgb(192, 255, 255)
+                .lblTantoNM.BackColor = Color.FromArgb(192, 255, 255)
 
             End If
         End With
@@ -548,16 +548,16 @@ Partial Public Class frmH0322MT
             Case 7      '変更
                 '処理モードを変更モードへ
 
-                Dim intPassW As FrmPassWard.frmPassW = Nothing
+                Dim frmPass As FrmPassWard.frmPassW = Nothing
 
                 If gintIni伝票変更Pass > 0 Then
-                    intPassW = New FrmPassWard.frmPassW
-                    intPassW.ShowDialog()
+                    frmPass = New FrmPassWard.frmPassW
+                    frmPass.ShowDialog()
                 End If
 
-                ' OrElse matters here: when no password is required, intPassW is never created,
+                ' OrElse matters here: when no password is required, frmPass is never created,
                 ' and the right-hand test is skipped so the dialog result is never read.
-                If gintIni伝票変更Pass = 0 OrElse intPassW.DialogResult = Windows.Forms.DialogResult.Yes Then
+                If gintIni伝票変更Pass = 0 OrElse frmPass.DialogResult = Windows.Forms.DialogResult.Yes Then
 
                     genmMode = 処理Mode.変更
                     Call sub処理区分画面設定(genmMode)
@@ -572,16 +572,16 @@ Partial Public Class frmH0322MT
 
             Case 8      '削除
 
-                Dim intPassW As FrmPassWard.frmPassW = Nothing
+                Dim frmPass As FrmPassWard.frmPassW = Nothing
 
                 If gintIni伝票削除Pass > 0 Then
-                    intPassW = New FrmPassWard.frmPassW
-                    intPassW.ShowDialog()
+                    frmPass = New FrmPassWard.frmPassW
+                    frmPass.ShowDialog()
                 End If
 
-                ' As in change mode, OrElse keeps intPassW from being read when no password dialog
+                ' As in change mode, OrElse keeps frmPass from being read when no password dialog
                 ' was shown.
-                If gintIni伝票削除Pass = 0 OrElse intPassW.DialogResult = Windows.Forms.DialogResult.Yes Then
+                If gintIni伝票削除Pass = 0 OrElse frmPass.DialogResult = Windows.Forms.DialogResult.Yes Then
 
                     genmMode = 処理Mode.削除
                     Call sub処理区分画面設定(genmMode)
@@ -595,14 +595,14 @@ Partial Public Class frmH0322MT
                 End If
 
             Case 9      '印刷
-                Dim strkubun As Integer
+                Dim intKubun As Integer
                 Dim strSQL As String
 
                 ' Maps the list position to a slip kind: positions 0 and 1 give 1 and 2, and
                 ' position 2 gives 11, position 3 gives 12.
-                strkubun = cboKUBUN.SelectedIndex + 1
-                If strkubun > 2 Then
-                    strkubun = strkubun + 8
+                intKubun = cboKUBUN.SelectedIndex + 1
+                If intKubun > 2 Then
+                    intKubun = intKubun + 8
                 End If
                 If genmMode = 処理Mode.新規 Then
                     ' New mode prints every pending slip for the store. Other modes print only the
