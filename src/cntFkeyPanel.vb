@@ -7,8 +7,8 @@ Namespace cntFkeyPanel
     Public Class cntFkeyPanel
         Inherits UserControl
 
-        Public Event cntFkey_Down(ByVal e As Integer)
-        Public Event cntFkey_Mouse(ByVal e As Boolean, ByVal intI As Integer)
+        Public Event cntFkey_Down(ByVal intFkey As Integer)
+        Public Event cntFkey_Mouse(ByVal blnEnter As Boolean, ByVal intFkey As Integer)
 
         Public mcntFPstrL_NAME(24) As String        'キー名称（"F1" 等）
         Public mcntFPstrB_NAME(24) As String        'キー表題
@@ -25,13 +25,13 @@ Namespace cntFkeyPanel
 
         Public Sub New()
             Me.Size = New Size(1012, 100)
-            Me.Font = New Font("ＭＳ ゴシック", 9.75!, FontStyle.Bold, GraphicsUnit.Point, CType(128, Byte))
+            Me.Font = New Font("ＭＳ ゴシック", 9.75!, FontStyle.Bold, GraphicsUnit.Point, 128)
             With mlblMsg
                 .SetBounds(4, 3, 800, 24)
                 .BorderStyle = BorderStyle.Fixed3D
                 .BackColor = Color.White
                 .TextAlign = ContentAlignment.MiddleLeft
-                .Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+                .Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, 128)
             End With
             mpbrBar.SetBounds(808, 5, 200, 20)
             mpbrBar.Visible = False

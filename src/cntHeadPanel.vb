@@ -24,7 +24,7 @@ Namespace cntHaedPanel
                     .SetBounds(intX(intI), intY(intI), intW(intI), If(intI = 0, 36, 22))
                     .TextAlign = If(intI = 0, ContentAlignment.MiddleLeft, ContentAlignment.MiddleCenter)
                     .Font = New Font("ＭＳ ゴシック", If(intI = 0, 18.0!, 11.25!), _
-                                     If(intI = 0, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.Point, CType(128, Byte))
+                                     If(intI = 0, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.Point, 128)
                     If intI = 4 OrElse intI = 6 OrElse intI = 8 OrElse intI = 9 Then
                         .BorderStyle = BorderStyle.FixedSingle
                         .BackColor = Color.White

@@ -29,7 +29,7 @@ Public Class frmH0322MT_設定
             .Add("strMemo1", GetType(String))
             .Add("strMemo2", GetType(String))
         End With
-        For intI As Integer = 2 To 12
+        For intI As Integer = KeyCtrl.区分 To KeyCtrl.発注伝番
             With gudt項目(intI)
                 dtbList.Rows.Add(intI, mstr項目(intI), If(.strName, "").Trim, .intLevel, .intInit, .intIndex, .intTabStop, .intFocus, _
                                  If(.strNewSet, "").Trim, If(.strMemo1, ""), If(.strMemo2, ""))
@@ -89,9 +89,9 @@ Public Class frmH0322MT_設定
             Dim strNew As String = dr("strNewSet").ToString.Trim
             Dim intNew As Integer
             Select Case intNo
-                Case 2
+                Case KeyCtrl.区分
                     If Not Integer.TryParse(strNew, intNew) OrElse intNew < 0 OrElse intNew > 3 Then strMsg = "区分の新規値は 0～3 です。"
-                Case 3, 4
+                Case KeyCtrl.委託仕入, KeyCtrl.伝票印刷
                     If strNew <> "0" AndAlso strNew <> "1" Then strMsg = mstr項目(intNo) & "の新規値は 0 か 1 です。"
             End Select
             If strMsg <> "" Then

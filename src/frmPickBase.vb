@@ -32,7 +32,7 @@ Public MustInherit Class frmPickBase
     '画面の体裁 (ＭＳ ゴシック、親の中央、最小化・タスクバー無し。blnFixed: 大きさ固定)。大きさは呼び出し側が後で設定する
     Friend Shared Sub sub画面設定(ByVal frm As Form, ByVal strText As String, ByVal blnFixed As Boolean)
         frm.Text = strText
-        frm.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
+        frm.Font = New Font("ＭＳ ゴシック", 11.25!, FontStyle.Regular, GraphicsUnit.Point, 128)
         frm.StartPosition = FormStartPosition.CenterParent
         If blnFixed Then
             frm.FormBorderStyle = FormBorderStyle.FixedDialog

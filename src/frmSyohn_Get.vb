@@ -80,8 +80,7 @@ Namespace FrmSyohn_Get
             If blnNameType Then
                 Return fncStr(objName).Trim
             End If
-            Dim intNo As Integer = fncInt(objNo)
-            Return intNo.ToString.PadLeft(4) & " : " & fncStr(objNoName).Trim
+            Return fncInt(objNo).ToString.PadLeft(4) & " : " & fncStr(objNoName).Trim
         End Function
 
         Protected Overrides Sub sub選択()

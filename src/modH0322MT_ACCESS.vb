@@ -41,8 +41,7 @@ Public Module modH0322MT_ACCESS
         End If
 
         For Each row As DataRow In dtb.Rows
-            Dim strVal As String = fncStr(row("SYSVAL")).Trim
-            Dim intVal As Integer = CInt(Val(strVal))
+            Dim intVal As Integer = CInt(Val(fncStr(row("SYSVAL"))))
             Dim blnVal As Boolean = (intVal <> 0)
 
             Select Case row("SYSKEY").ToString.Trim
@@ -410,16 +409,16 @@ Public Module modH0322MT_ACCESS
     ''' </summary>
     Public Function GetTaxRate(ByVal enmTaxNo As TaxNo, ByVal udtSYOHN As clsSYOHN.mclsSYOHN.Data, ByVal intDate As Integer) As Decimal
         Dim intTaxNo As Integer
-        Dim udtTax As clsTAXMF.TaxInfo
+        Dim objTax As clsTAXMF.TaxInfo
 
         Select Case enmTaxNo
             Case TaxNo.No1 : intTaxNo = udtSYOHN.EffectiveTaxNo1
             Case Else : intTaxNo = udtSYOHN.EffectiveTaxNoD
         End Select
 
-        udtTax = gobjTaxmf.GetTaxInfo(intTaxNo, intDate)
-        If udtTax Is Nothing Then Return -1
-        Return udtTax.RITU
+        objTax = gobjTaxmf.GetTaxInfo(intTaxNo, intDate)
+        If objTax Is Nothing Then Return -1
+        Return objTax.RITU
     End Function
 
     ''' <summary>税率別の集計に金額を加える (無い税率は新しく加える)。</summary>

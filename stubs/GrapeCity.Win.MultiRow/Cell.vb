@@ -182,7 +182,7 @@ Namespace GrapeCity.Win.MultiRow
         Private mcolDisabledBack As Color
         Private mcolGradient As Color()
         Private menmDirection As GradientDirection
-        Private menmGradient As GradientStyle = GradientStyle.NotSet
+        Private menmGradientStyle As GradientStyle = GradientStyle.NotSet
         Friend mobjOwner As Object                  ' Cell または GcMultiRow (再描画先)
 
         Public Property BackColor As Color
@@ -237,10 +237,10 @@ Namespace GrapeCity.Win.MultiRow
 
         Public Property GradientStyle As GradientStyle
             Get
-                Return menmGradient
+                Return menmGradientStyle
             End Get
             Set(value As GradientStyle)
-                menmGradient = value
+                menmGradientStyle = value
                 subRepaint()
             End Set
         End Property
@@ -248,8 +248,8 @@ Namespace GrapeCity.Win.MultiRow
         ''' <summary>GradientColors で塗るか (NotSet / None / Solid 以外)</summary>
         Friend ReadOnly Property blnGradient As Boolean
             Get
-                Return menmGradient <> GradientStyle.NotSet AndAlso menmGradient <> GradientStyle.None AndAlso
-                    menmGradient <> GradientStyle.Solid AndAlso mcolGradient IsNot Nothing AndAlso mcolGradient.Length >= 2
+                Return menmGradientStyle <> GradientStyle.NotSet AndAlso menmGradientStyle <> GradientStyle.None AndAlso
+                    menmGradientStyle <> GradientStyle.Solid AndAlso mcolGradient IsNot Nothing AndAlso mcolGradient.Length >= 2
             End Get
         End Property
 

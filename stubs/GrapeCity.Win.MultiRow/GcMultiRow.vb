@@ -579,8 +579,7 @@ Namespace GrapeCity.Win.MultiRow
         End Sub
 
         Private Function fncCellRect(intRow As Integer, cel As Cell) As Rectangle
-            Dim intY As Integer = fncHeaderHeight() + (intRow - mintTopRow) * fncRowHeight()
-            Return fncScaled(cel, intY)
+            Return fncScaled(cel, fncHeaderHeight() + (intRow - mintTopRow) * fncRowHeight())
         End Function
 
         Private Sub subScrollTo(intTop As Integer)

@@ -88,7 +88,7 @@ Namespace Oracle.DataAccess.Client
             Dim chrQuote As Char = Nothing
             Dim intPos As Integer = 0
             Dim intEnd As Integer
-            Dim strName As String, strMy As String = ""
+            Dim strName As String, strMyParam As String = ""
             Dim objPrm As OracleParameter
 
             Do While intPos < strSQL.Length
@@ -103,14 +103,14 @@ Namespace Oracle.DataAccess.Client
                         intEnd += 1
                     Loop
                     strName = strSQL.Substring(intPos + 1, intEnd - intPos - 1)
-                    If Not dicName.TryGetValue(strName, strMy) Then
+                    If Not dicName.TryGetValue(strName, strMyParam) Then
                         objPrm = Parameters.mlstParam.Find(Function(p) String.Equals(p.mstrName, strName, StringComparison.OrdinalIgnoreCase))
                         If objPrm Is Nothing Then Throw New InvalidOperationException("ORA-01008: not all variables bound (:" & strName & ")")
-                        strMy = "@P" & dicName.Count.ToString
-                        dicName.Add(strName, strMy)
-                        cmd.Parameters.AddWithValue(strMy, objPrm.mobjValue)
+                        strMyParam = "@P" & dicName.Count.ToString
+                        dicName.Add(strName, strMyParam)
+                        cmd.Parameters.AddWithValue(strMyParam, objPrm.mobjValue)
                     End If
-                    sbSQL.Append(strMy)
+                    sbSQL.Append(strMyParam)
                     intPos = intEnd
                     Continue Do
                 End If

@@ -36,7 +36,7 @@ Namespace Oracle.DataAccess.Client
         ''' <summary>Oracle 形式の接続文字列を MySqlConnector の接続文字列に変換する</summary>
         Private Shared Function fncConvConnect(ByVal strOra As String) As String
             Dim objCsb As New MySqlConnectionStringBuilder
-            Dim strKey As String, strVal As String, strSrc As String
+            Dim strKey As String, strVal As String
             Dim intPos As Integer
 
             For Each strItem As String In strOra.Split(";"c)
@@ -51,18 +51,17 @@ Namespace Oracle.DataAccess.Client
                         objCsb.Password = strVal
                     Case "DATASOURCE"
                         ' host[:port][/database]
-                        strSrc = strVal
-                        intPos = strSrc.IndexOf("/"c)
+                        intPos = strVal.IndexOf("/"c)
                         If intPos >= 0 Then
-                            objCsb.Database = strSrc.Substring(intPos + 1)
-                            strSrc = strSrc.Substring(0, intPos)
+                            objCsb.Database = strVal.Substring(intPos + 1)
+                            strVal = strVal.Substring(0, intPos)
                         End If
-                        intPos = strSrc.IndexOf(":"c)
+                        intPos = strVal.IndexOf(":"c)
                         If intPos >= 0 Then
-                            objCsb.Port = CUInt(strSrc.Substring(intPos + 1))
-                            strSrc = strSrc.Substring(0, intPos)
+                            objCsb.Port = CUInt(strVal.Substring(intPos + 1))
+                            strVal = strVal.Substring(0, intPos)
                         End If
-                        objCsb.Server = strSrc
+                        objCsb.Server = strVal
                 End Select
             Next
             objCsb.CharacterSet = "utf8mb4"

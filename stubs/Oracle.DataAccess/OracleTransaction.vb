@@ -18,7 +18,7 @@ Namespace Oracle.DataAccess.Client
             Try
                 mtrnMy.Commit()
             Finally
-                subEnd()
+                subDetach()
             End Try
         End Sub
 
@@ -26,11 +26,11 @@ Namespace Oracle.DataAccess.Client
             Try
                 mtrnMy.Rollback()
             Finally
-                subEnd()
+                subDetach()
             End Try
         End Sub
 
-        Private Sub subEnd()
+        Private Sub subDetach()
             If mcnnOra.mtrnCurrent Is Me Then mcnnOra.mtrnCurrent = Nothing
         End Sub
 

@@ -1,4 +1,4 @@
-''' <summary>[change] F7 変更・F8 削除。</summary>
+''' <summary>F7 変更・F8 削除。</summary>
 Public Class ChangeDeleteTests
 
     Private Const C_LINES As String = "SELECT GYO, JAN, KOSU FROM SITZM WHERE KAISYA = 1 AND SEQ = :SEQ AND BGYO = 0 ORDER BY GYO"
@@ -7,7 +7,7 @@ Public Class ChangeDeleteTests
     '数量変更・行追加・取消行を F12 で書き直す (発行済のタグは残る)。もう一度読むと変わっている
     <Fact>
     Public Sub F7_ChangeQuantityAddAndDeleteLines()
-        Using g As New GuardSlips, k As New KeepSettings
+        Using objGuard As New GuardSlips, objKeep As New KeepSettings
             '担当者 2 (パスワード 1234) で起動し、変更にパスワードを求める設定
             SetCommonSetting("Xml担当者", "2")
             SetCommonSetting("Xml変更Pass", "1")

@@ -1,4 +1,4 @@
-''' <summary>[header] 見出しの入力・名称・検索、伝票番号の Enter で伝票を始める。</summary>
+''' <summary>見出しの入力・名称・検索、伝票番号の Enter で伝票を始める。</summary>
 Public Class HeaderTests
 
     '空の伝票番号は次の番号。キーを固め、税・運送費を開け、明細の 1 行目へ

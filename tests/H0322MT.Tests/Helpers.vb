@@ -6,7 +6,7 @@ Imports Oracle.DataAccess.Client
 Public Module Helpers
 
     '接続文字列は製品の共通設定 (出力フォルダの INI\共通設定.xml) から読む
-    Private ReadOnly C_CONNECT As String = CommonSettings(AppDomain.CurrentDomain.BaseDirectory).DocumentElement("XmlConnectString").InnerText
+    Private ReadOnly mstrConnect As String = CommonSettings(AppDomain.CurrentDomain.BaseDirectory).DocumentElement("XmlConnectString").InnerText
 
     'strDir\INI\共通設定.xml (画面が読むのは clsCommDB.dll の横のもの)
     Private Function CommonSettingsFile(Optional strDir As String = Nothing) As String
@@ -29,7 +29,7 @@ Public Module Helpers
 
     '検証用の接続で、名前・値の組を結び付けた命令を fnc に渡す
     Private Function fncDb(Of T)(strSQL As String, prm() As Object, fnc As Func(Of OracleCommand, T)) As T
-        Dim cnn As New OracleConnection(C_CONNECT)
+        Dim cnn As New OracleConnection(mstrConnect)
         Try
             cnn.Open()
             Dim cmd As New OracleCommand(strSQL, cnn) With {.BindByName = True}
@@ -78,7 +78,7 @@ Public Module Helpers
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            Dim cnn As New OracleConnection(C_CONNECT)
+            Dim cnn As New OracleConnection(mstrConnect)
             Try
                 cnn.Open()
                 For Each kv As KeyValuePair(Of String, DataTable) In mdic

@@ -1,5 +1,5 @@
 
-''' <summary>[keys] 担当者変更、画面設定、中止・新規・終了、全取消・全解除。</summary>
+''' <summary>担当者変更、画面設定、中止・新規・終了、全取消・全解除。</summary>
 Public Class KeyTests
 
     'Shift+F1: 担当者を検索で選びパスワード (違えば断って検索し直し) で交代。F1 で終わると次の起動はその担当者
@@ -28,13 +28,13 @@ Public Class KeyTests
                 DriveDialogs(Function(f)
                                  Dim dgv As DataGridView = FindAll(Of DataGridView)(f).First()
                                  dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, DataRowView)).
-                                     First(Function(v) CInt(v("NO")) = 11)("strMemo1") = "テスト用ガイド"
+                                     First(Function(v) CInt(v("NO")) = KeyCtrl.伝票番号)("strMemo1") = "テスト用ガイド"
                                  ClickButton(f, "更新")
                                  Return True
                              End Function)
                 '画面は F17 を使えるようにしない (sub画面初期化・sub処理区分Fkey設定) ので、このキーだけ処理を直接呼ぶ
                 CallPrivate(frm, "CntFP_cntFkey_Down", 17)
-                Assert.Equal("テスト用ガイド", gudt項目(11).strMemo1)
+                Assert.Equal("テスト用ガイド", gudt項目(KeyCtrl.伝票番号).strMemo1)
                 Assert.Contains("テスト用ガイド", File.ReadAllText(Path.Combine(Application.StartupPath, "INI", "H0322MT_仕入入力.xml")))
                 CallPrivate(frm.txtDenp, "OnGotFocus", EventArgs.Empty)
                 Assert.Equal("テスト用ガイド", frm.CntFP.mcntFPstrMsg)

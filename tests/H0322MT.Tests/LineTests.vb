@@ -1,4 +1,4 @@
-''' <summary>[lines] 明細の行: 商品・金額・税・合計、検索。</summary>
+''' <summary>明細の行: 商品・金額・税・合計、検索。</summary>
 Public Class LineTests
 
     'JAN で行が埋まり固まり数量へ。数量で金額・合計・税率ごとの税 (仕入先 1 は切捨て)・次の行。取消は合計から外れる

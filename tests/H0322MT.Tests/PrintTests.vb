@@ -1,5 +1,5 @@
 
-''' <summary>[print] F9 で仕入伝票を印刷、Shift+F3 で印刷待ちを外す。</summary>
+''' <summary>F9 で仕入伝票を印刷、Shift+F3 で印刷待ちを外す。</summary>
 Public Class PrintTests
 
     Private Const C_PENDING As String = "SELECT COUNT(*) FROM SITZ WHERE KAISYA = 1 AND TENPO = 1 AND DENPR = 1"

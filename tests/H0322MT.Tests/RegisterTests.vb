@@ -1,4 +1,4 @@
-''' <summary>[register] 新規モードの F12 で仕入伝票を登録する。</summary>
+''' <summary>新規モードの F12 で仕入伝票を登録する。</summary>
 Public Class RegisterTests
 
     '商品 2 行・JAN 無しの行 (新しいコード)・取消行・セット商品 (数量 2) を F12 (確認あり) で登録:

@@ -35,8 +35,8 @@ Public Module ScreenHost
             Thread.Sleep(100)
         Next
         Dim strBin As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
-        Dim strDll As String = IO.Path.GetDirectoryName(GetType(clsCommDB.mclsCommDB).Assembly.Location)
-        For Each strTo As String In {Application.StartupPath, strDll}
+        Dim strDllDir As String = IO.Path.GetDirectoryName(GetType(clsCommDB.mclsCommDB).Assembly.Location)
+        For Each strTo As String In {Application.StartupPath, strDllDir}
             If IO.Path.GetFullPath(strTo).TrimEnd("/"c) = strBin Then Continue For
             For Each strDir As String In {"INI", "Label"}
                 IO.Directory.CreateDirectory(IO.Path.Combine(strTo, strDir))
@@ -44,7 +44,7 @@ Public Module ScreenHost
                     IO.File.Copy(strFile, IO.Path.Combine(strTo, strDir, IO.Path.GetFileName(strFile)), True)
                 Next
             Next
-            If strTo <> strDll Then IO.File.Copy(IO.Path.Combine(strBin, "clsCommDB.dll"), IO.Path.Combine(strTo, "clsCommDB.dll"), True)
+            If strTo <> strDllDir Then IO.File.Copy(IO.Path.Combine(strBin, "clsCommDB.dll"), IO.Path.Combine(strTo, "clsCommDB.dll"), True)
         Next
         mblnPrepared = True
     End Sub

@@ -1,4 +1,4 @@
-''' <summary>[build] 画面の起動: Load と Shown が設定・マスタ・パネルを用意する。</summary>
+''' <summary>画面の起動: Load と Shown が設定・マスタ・パネルを用意する。</summary>
 Public Class StartTests
 
     <Fact>
