@@ -41,7 +41,7 @@ Public Module modH0322MT_ACCESS
         End If
 
         For Each row As DataRow In dtb.Rows
-            Dim intVal As Integer = CInt(Val(fncStr(row("SYSVAL"))))
+            Dim intVal As Integer = CInt(Val(fncStr(row("SYSVAL")).Trim))
             Dim blnVal As Boolean = (intVal <> 0)
 
             Select Case row("SYSKEY").ToString.Trim
