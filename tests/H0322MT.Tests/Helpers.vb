@@ -106,6 +106,7 @@ Public Module Helpers
         Private ReadOnly mdic As New Dictionary(Of String, Byte())
 
         Public Sub New()
+            PrepareFolders()
             For Each strFile As String In {CommonSettingsFile(), Path.Combine(Application.StartupPath, "INI", "H0322MT_仕入入力.xml")}
                 mdic(strFile) = File.ReadAllBytes(strFile)
             Next

@@ -19,11 +19,11 @@ Public Module ScreenHost
     Private mblnPrepared As Boolean
 
     'テスト実行では Application.StartupPath がテストホストのフォルダ、clsCommDB.dll がシャドウコピーのフォルダになる。
-    '製品はそこから INI・Label・clsCommDB.dll を読むので、初回に出力フォルダから写す
+    '製品はそこから INI・Label・clsCommDB.dll を読むので、初回 (画面の起動か設定の控え) に出力フォルダから写す
     Private Declare Function XOpenDisplay Lib "libX11" (ByVal display As IntPtr) As IntPtr
     Private Declare Function XCloseDisplay Lib "libX11" (ByVal display As IntPtr) As Integer
 
-    Private Sub PrepareFolders()
+    Public Sub PrepareFolders()
         If mblnPrepared Then Exit Sub
         'X サーバーが接続を受け付けるまで待つ (WinForms の初期化は一度失敗すると同じプロセスでは戻らない)
         For i As Integer = 1 To 100
